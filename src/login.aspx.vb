@@ -6,7 +6,7 @@ Public Class login
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Session("bitLogin") = True Then
-            Response.Redirect("BloqueoCupos/reserva_cupos.aspx")
+            Response.Redirect("BloqueoCupos/RegReserva.aspx")
         Else
 
         End If

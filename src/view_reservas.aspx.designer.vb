@@ -20,7 +20,7 @@ Partial Public Class view_reservas
     '''Campo generado automáticamente.
     '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
     '''</remarks>
-    Protected WithEvents ctr_headerID As Global.ctr_header
+    Protected WithEvents ctr_headerID As Global.app_FuerzaVenta.ctr_header
 
     '''<summary>
     '''Control ctr_sidebarID.
@@ -29,7 +29,7 @@ Partial Public Class view_reservas
     '''Campo generado automáticamente.
     '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
     '''</remarks>
-    Protected WithEvents ctr_sidebarID As Global.ctr_sidebar
+    Protected WithEvents ctr_sidebarID As Global.app_FuerzaVenta.ctr_sidebar
 
     '''<summary>
     '''Control lstReportesID.

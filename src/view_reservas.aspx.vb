@@ -259,6 +259,7 @@ Public Class view_reservas
 
         grvAdPaxID.DataSource = Nothing
         grvAdPaxID.DataBind()
+        FirstGridViewRow()
 
         sSQL = "SELECT CP.id_pax,CP.str_nombres,CP.str_apellidos,CP.int_cedula,CP.int_telefono,CS.str_estatus,CR.dc_tarifa,CR.dc_tarifaTotal,CP.dt_fecha_nacimiento,CP.str_boleto,CP.str_noFactura,CP.int_moneda,CP.Localizador_Kiu " &
             " FROM dbo.FV_BlqCupos_RegPaxCupos AS CP" &
@@ -925,7 +926,7 @@ Public Class view_reservas
                 Dim strCorreosAVE As String = "coordinacion1@empresa.example;coordinacion2@empresa.example"
                 If Drp.Text = 2 Then 'si se notifica que un registro pasó a estatus "Pagado"
                     If sp_monedaID.InnerText = "USD" Then
-                        strCorreosAVE += "grupoventas@empresa.example"
+                        strCorreosAVE += ";grupoventas@empresa.example"
                     End If
                 End If
 

@@ -1,0 +1,16 @@
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../test.aspx.vb" Inherits="app_FuerzaVenta.test" %>
+<%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
+<%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><meta charset="utf-8" /><title>Bloqueos - test</title></head>
+<body>
+<form id="form1" runat="server">
+  <uc:header ID="ctr_headerID" runat="server" />
+  <uc:sidebar ID="ctr_sidebarID" runat="server" />
+  <p><label>Fecha <asp:TextBox ID="txt_fechaID" runat="server" /></label>
+     <label>Ruta <asp:DropDownList ID="lst_rutaID" runat="server" /></label></p>
+  <div id="dv_infoDiasRsvID" runat="server" visible="false"><span id="sp_DifDiaID" runat="server"></span></div>
+</form>
+</body>
+</html>
