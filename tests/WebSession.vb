@@ -20,6 +20,12 @@ Public Class WebSession
         _client = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = False}) With {.Timeout = TimeSpan.FromMinutes(3)}
     End Sub
 
+    ''' <summary>Logs in through login.aspx and returns the page it lands on.</summary>
+    Public Function LogIn(cedula As String, clave As String) As String
+        [Get]("/login.aspx")
+        Return PostBack("btn_loginID", New Dictionary(Of String, String) From {{"inpcedulaID", cedula}, {"inppassID", clave}})
+    End Function
+
     ''' <summary>GET a page (relative to the site root or to the current page) and follow redirects.</summary>
     Public Function [Get](path As String) As String
         Return Send(HttpMethod.Get, Resolve(path), Nothing)
