@@ -805,6 +805,7 @@ Public Class reserva_cupos
 
         Dim intDiferencia As Integer
 
+        If txt_fecRsvID.Text = "" Then Exit Sub
         intDiferencia = DateDiff(DateInterval.Day, DateTime.Today, CDate(txt_fecRsvID.Text))
         intDiferencia = intDiferencia - 5
 

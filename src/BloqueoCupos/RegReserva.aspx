@@ -20,20 +20,20 @@
   <div id="dv_consultaID" runat="server" visible="false">
     <asp:GridView ID="grvLstConsultaID" runat="server" AutoGenerateColumns="false">
       <Columns>
-        <asp:BoundField DataField="id" HeaderText="Id" />
-        <asp:BoundField DataField="str_descripcion" HeaderText="Aerolínea" />
-        <asp:BoundField DataField="str_vuelo" HeaderText="Vuelo" />
-        <asp:BoundField DataField="str_ruta" HeaderText="Ruta" />
-        <asp:BoundField DataField="str_hora_salida" HeaderText="Salida" />
-        <asp:BoundField DataField="str_hora_llegada" HeaderText="Llegada" />
-        <asp:BoundField DataField="int_cuposRest" HeaderText="Cupos" />
-        <asp:BoundField DataField="str_localizador" HeaderText="Localizador" />
-        <asp:BoundField DataField="dt_fecReserva" HeaderText="Fecha" DataFormatString="{0:dd/MM/yyyy}" />
-        <asp:BoundField DataField="dc_tarifa" HeaderText="Tarifa" />
-        <asp:BoundField DataField="int_moneda" HeaderText="Moneda" />
-        <asp:BoundField DataField="total_ftu" HeaderText="Total" />
-        <asp:BoundField DataField="id_la" HeaderText="" />
-        <asp:BoundField DataField="id_ruta" HeaderText="" />
+        <asp:BoundField DataField="id" HtmlEncode="false" HeaderText="Id" />
+        <asp:BoundField DataField="str_descripcion" HtmlEncode="false" HeaderText="Aerolínea" />
+        <asp:BoundField DataField="str_vuelo" HtmlEncode="false" HeaderText="Vuelo" />
+        <asp:BoundField DataField="str_ruta" HtmlEncode="false" HeaderText="Ruta" />
+        <asp:BoundField DataField="str_hora_salida" HtmlEncode="false" HeaderText="Salida" />
+        <asp:BoundField DataField="str_hora_llegada" HtmlEncode="false" HeaderText="Llegada" />
+        <asp:BoundField DataField="int_cuposRest" HtmlEncode="false" HeaderText="Cupos" />
+        <asp:BoundField DataField="str_localizador" HtmlEncode="false" HeaderText="Localizador" />
+        <asp:BoundField DataField="dt_fecReserva" HtmlEncode="false" HeaderText="Fecha" DataFormatString="{0:dd/MM/yyyy}" />
+        <asp:BoundField DataField="dc_tarifa" HtmlEncode="false" HeaderText="Tarifa" />
+        <asp:BoundField DataField="int_moneda" HtmlEncode="false" HeaderText="Moneda" />
+        <asp:BoundField DataField="total_ftu" HtmlEncode="false" HeaderText="Total" />
+        <asp:BoundField DataField="id_la" HtmlEncode="false" HeaderText="" />
+        <asp:BoundField DataField="id_ruta" HtmlEncode="false" HeaderText="" />
         <asp:ButtonField CommandName="regBloq" Text="Reservar" />
       </Columns>
     </asp:GridView>

@@ -1,0 +1,118 @@
+Imports System.Text.RegularExpressions
+Imports Xunit
+
+Public Class ReservaTests
+
+    ''' <summary>An allotment of its own for each test: 5 seats of route 66 on a date four weeks ahead.</summary>
+    Private Shared Function NewAllotment(Optional days As Integer = 28) As String
+        Dim locator = "R" & DateTime.Now.ToString("HHmmssfff")
+        Db.Rows("insert into dbo.fv_bloqcupos_cuposxlocalizador(str_localizador,int_cupos,int_cuposrest,int_la,dt_fecreserva,str_vuelo,id_ruta,int_moneda,total_ftu,activo) values($1,5,5,2,current_date + $2,'VS205',66,1,'100.00',true)", locator, days)
+        Return locator
+    End Function
+
+    Private Shared Function DateAhead(days As Integer) As String
+        Return Date.Today.AddDays(days).ToString("dd/MM/yyyy")
+    End Function
+
+    Private Shared Function Search(web As WebSession, fecha As String, ruta As String) As String
+        web.Get("/BloqueoCupos/RegReserva.aspx")
+        If fecha <> "" Then web.PostBack("txt_fechaID", New Dictionary(Of String, String) From {{"txt_fechaID", fecha}})
+        Return web.PostBack("btn_consltID", New Dictionary(Of String, String) From {{"lst_rutaID", ruta}})
+    End Function
+
+    ''' <summary>Searches by date, picks the allotment's row and lands on reserva_cupos.aspx.</summary>
+    Private Shared Sub OpenReservation(web As WebSession, locator As String, days As Integer)
+        Search(web, DateAhead(days), "Seleccione la ruta")
+        Dim rows = Regex.Matches(web.Html, "<tr>\s*<td.*?</tr>", RegexOptions.Singleline).Select(Function(m) m.Value).ToList()
+        Dim index = rows.FindIndex(Function(r) r.Contains(">" & locator & "<"))
+        web.PostBack("grvLstConsultaID", New Dictionary(Of String, String) From {{"__EVENTARGUMENT", "regBloq$" & index}})
+    End Sub
+
+    Private Shared Function Pax(row As Integer, nombre As String, cedula As String, codigo As String) As Dictionary(Of String, String)
+        Dim p = "grvCupoPaxID$ctl0" & row & "$"
+        Return New Dictionary(Of String, String) From {{p & "txtNamePaxID", nombre}, {p & "txtApellPaxID", "Prueba"}, {p & "txtDniPaxID", cedula}, {p & "txtTlfnoPaxID", "04140000000"}, {p & "txtCodFactuID", codigo}}
+    End Function
+
+    ''' <summary>The posted name of a grid's control, e.g. "grvCupoPaxID$ctl04$btnSaveID".</summary>
+    Private Shared Function GridName(web As WebSession, suffix As String) As String
+        Return Regex.Match(web.Html, "name=""(grvCupoPaxID\$[^""]*\$" & suffix & ")""").Groups(1).Value
+    End Function
+
+    <Fact>
+    Public Sub SearchByRouteDateOrBothWarnsInsideFourDaysAndClears()
+        Dim locator = NewAllotment()
+        Dim web As New WebSession()
+        web.LogIn("10000001", "clave1")
+        Assert.Contains(">" & locator & "<", Search(web, "", "CCS PMV"))
+        Assert.Contains(">" & locator & "<", Search(web, DateAhead(28), "Seleccione la ruta"))
+        Assert.Equal({"Seleccione la ruta", "CCS PMV"}, Regex.Matches(Regex.Match(web.Html, "<select name=""lst_rutaID"".*?</select>", RegexOptions.Singleline).Value, ">([^<]+)</option>").Select(Function(m) m.Groups(1).Value))
+        Assert.Contains(">" & locator & "<", Search(web, DateAhead(28), "CCS PMV"))
+        Assert.Null(web.TextOf("dv_infoDiasRsvID"))
+
+        web.PostBack("btn_cleanConsltID")
+        Assert.Equal("", web.ValueOf("txt_fechaID"))
+        Assert.DoesNotContain(locator, web.Html)
+
+        web.PostBack("txt_fechaID", New Dictionary(Of String, String) From {{"txt_fechaID", DateAhead(3)}})
+        Assert.Contains("menor a la cantidad de días (4)", web.TextOf("dv_infoDiasRsvID"))
+    End Sub
+
+    <Fact>
+    Public Sub PickedRowFillsTheReservationForm()
+        Dim locator = NewAllotment()
+        Dim web As New WebSession()
+        web.LogIn("10000001", "clave1")
+        OpenReservation(web, locator, 28)
+        Assert.EndsWith("/BloqueoCupos/reserva_cupos.aspx", web.Url.AbsolutePath)
+        Assert.Equal(locator, web.ValueOf("txt_localizadorID"))
+        Assert.Equal(DateAhead(28), web.ValueOf("txt_fecRsvID"))
+        Assert.Equal("5", web.ValueOf("inpCuposID"))
+        Assert.Equal("Bs.F", web.ValueOf("inpMonedaID"))
+        Assert.Equal("VS205", web.ValueOf("inpNroVueloID"))
+        Assert.Matches("<option selected=""selected"" value=""2"">", web.Html)
+        Assert.Matches("<option selected=""selected"" value=""CCS PMV"">", web.Html)
+    End Sub
+
+    <Fact>
+    Public Sub ReserveTwoPassengersRemoveOneLookUpBillingAndSave()
+        Dim locator = NewAllotment()
+        Dim mails = CLng(Db.Scalar("select count(*) from dbo.fv_outbox"))
+        Dim web As New WebSession()
+        web.LogIn("10000001", "clave1")
+        OpenReservation(web, locator, 28)
+        Dim first = Pax(2, "Juan", "7000001", "")
+        first(GridName(web, "btnAddID")) = "Agregar pasajero"
+        web.PostBack("", first)
+        Dim second = Pax(3, "Rosa", "7000002", "123")
+        second("__EVENTARGUMENT") = "Delete$0"
+        web.PostBack("grvCupoPaxID", second)
+        Assert.Equal({"Rosa"}, web.FormFields().Where(Function(f) f.Key.EndsWith("$txtNamePaxID")).Select(Function(f) f.Value))
+        web.PostBack("grvCupoPaxID$ctl02$lnkCodFactID")
+        Assert.Equal("Viajes Ejemplo, C.A.", web.TextOf("nombreClienteID"))
+
+        web.Click(GridName(web, "btnSaveID"))
+        Dim id = CInt(Db.Scalar("select id_reserva from dbo.fv_bloqcupos_reservas where str_nrolocalizador = $1", locator))
+        Assert.Equal("La reserva fue registrada correctamente. Tiene 24 horas para registrar el pago. N° reserva: " & id, web.TextOf("lbl_RegOkID"))
+        Assert.Equal("Rosa", CStr(Db.Scalar("select string_agg(str_nombres, ',') from dbo.fv_blqcupos_regpaxcupos where int_nroreserva = $1 and str_codfactcliente = '123'", id)))
+        Assert.Equal(4, CInt(Db.Scalar("select int_cuposrest from dbo.fv_bloqcupos_cuposxlocalizador where str_localizador = $1", locator)))
+        Assert.Equal(mails + 1, CLng(Db.Scalar("select count(*) from dbo.fv_outbox")))
+        Assert.Contains("Localizador: " & locator, CStr(Db.Scalar("select mensaje from dbo.fv_outbox order by id desc limit 1")))
+    End Sub
+
+    <Theory>
+    <InlineData("txt_localizadorID", "Debe ingresar un número de localizador.")>
+    <InlineData("txt_fecRsvID", "Debe elegir una fecha de reserva.")>
+    Public Sub SaveWithoutLocatorOrDateWritesNothing(emptied As String, message As String)
+        Dim locator = NewAllotment()
+        Dim web As New WebSession()
+        web.LogIn("10000001", "clave1")
+        OpenReservation(web, locator, 28)
+        Dim fields = Pax(2, "Juan", "7000003", "")
+        fields(emptied) = ""
+        fields(GridName(web, "btnSaveID")) = "Guardar reserva"
+        web.PostBack("", fields)
+        Assert.Equal(message, web.TextOf("lbl_errorID"))
+        Assert.Equal(0L, CLng(Db.Scalar("select count(*) from dbo.fv_bloqcupos_reservas where str_nrolocalizador = $1", locator)))
+    End Sub
+
+End Class
