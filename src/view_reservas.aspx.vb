@@ -131,7 +131,7 @@ Public Class view_reservas
             " inner join dbo.Fv_BloqCupos_Reservas as CR on CP.int_nroReserva = CR.id_reserva" &
             " inner join Maestro_Seguridad.dbo.Maestro_Usuarios as MU on CP.str_registro = MU.int_cedula" &
             " inner join dbo.FV_BlqCupos_status as CS on CP.id_status = CS.id_status" &
-            " where CP.dt_fecRegistro > CONVERT(DATE,'2019-10-23') " & IIf(lstReportesID.SelectedValue = 1, " and CP.id_status = 3 order by CR.dt_fecReserva desc", " order by CR.dt_fecReserva desc")
+            " where CP.dt_fecRegistro > CONVERT(DATE,'2019-10-23') " & strMoneda & IIf(lstReportesID.SelectedValue = 1, " and CP.id_status = 3 order by CR.dt_fecReserva desc", " order by CR.dt_fecReserva desc")
 
         Else
 
@@ -140,7 +140,7 @@ Public Class view_reservas
             " inner join dbo.Fv_BloqCupos_Reservas as CR on CP.int_nroReserva = CR.id_reserva" &
             " inner join Maestro_Seguridad.dbo.Maestro_Usuarios as MU on CP.str_registro = MU.int_cedula" &
             " inner join dbo.FV_BlqCupos_status as CS on CP.id_status = CS.id_status" &
-            " where CP.dt_fecRegistro > CONVERT(DATE,'2019-10-23') and CP.str_registro = @ci" &
+            " where CP.dt_fecRegistro > CONVERT(DATE,'2019-10-23') and CP.str_registro = @ci " & strMoneda &
             IIf(lstReportesID.SelectedValue = 1, " and CP.id_status = 3 order by CR.dt_fecReserva desc", " order by CR.dt_fecReserva desc")
         End If
 

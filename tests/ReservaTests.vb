@@ -3,11 +3,21 @@ Imports Xunit
 
 Public Class ReservaTests
 
-    ''' <summary>An allotment of its own for each test: 5 seats of route 66 on a date four weeks ahead.</summary>
-    Private Shared Function NewAllotment(Optional days As Integer = 28) As String
+    ''' <summary>An allotment of its own for each test: 5 seats of route 66 (or 68 in dollars) four weeks ahead.</summary>
+    Friend Shared Function NewAllotment(Optional moneda As Integer = 1) As String
         Dim locator = "R" & DateTime.Now.ToString("HHmmssfff")
-        Db.Rows("insert into dbo.fv_bloqcupos_cuposxlocalizador(str_localizador,int_cupos,int_cuposrest,int_la,dt_fecreserva,str_vuelo,id_ruta,int_moneda,total_ftu,activo) values($1,5,5,2,current_date + $2,'VS205',66,1,'100.00',true)", locator, days)
+        Db.Rows("insert into dbo.fv_bloqcupos_cuposxlocalizador(str_localizador,int_cupos,int_cuposrest,int_la,dt_fecreserva,str_vuelo,id_ruta,int_moneda,total_ftu,activo) values($1,5,5,2,current_date + 28,'VS205',$2,$3,'100.00',true)", locator, If(moneda = 1, 66, 68), moneda)
         Return locator
+    End Function
+
+    ''' <summary>Reserves one passenger on a new allotment through the pages; returns the reservation's number.</summary>
+    Friend Shared Function Reserve(web As WebSession, cedula As String, Optional moneda As Integer = 1) As Integer
+        Dim locator = NewAllotment(moneda)
+        OpenReservation(web, locator, 28)
+        Dim fields = Pax(2, "Pasajero", cedula, "")
+        fields(GridName(web, "btnSaveID")) = "Guardar reserva"
+        web.PostBack("", fields)
+        Return CInt(Db.Scalar("select id_reserva from dbo.fv_bloqcupos_reservas where str_nrolocalizador = $1", locator))
     End Function
 
     Private Shared Function DateAhead(days As Integer) As String
@@ -45,7 +55,8 @@ Public Class ReservaTests
         web.LogIn("10000001", "clave1")
         Assert.Contains(">" & locator & "<", Search(web, "", "CCS PMV"))
         Assert.Contains(">" & locator & "<", Search(web, DateAhead(28), "Seleccione la ruta"))
-        Assert.Equal({"Seleccione la ruta", "CCS PMV"}, Regex.Matches(Regex.Match(web.Html, "<select name=""lst_rutaID"".*?</select>", RegexOptions.Singleline).Value, ">([^<]+)</option>").Select(Function(m) m.Groups(1).Value))
+        Dim routes = Db.Rows("select distinct r.str_ruta from dbo.fv_bloqcupos_cuposxlocalizador c join dbo.fv_blqcupos_rutas r on r.id_ruta = c.id_ruta where c.dt_fecreserva = current_date + 28 order by 1").Select(Function(r) CStr(r(0)))
+        Assert.Equal(routes.Prepend("Seleccione la ruta"), Regex.Matches(Regex.Match(web.Html, "<select name=""lst_rutaID"".*?</select>", RegexOptions.Singleline).Value, ">([^<]+)</option>").Select(Function(m) m.Groups(1).Value))
         Assert.Contains(">" & locator & "<", Search(web, DateAhead(28), "CCS PMV"))
         Assert.Null(web.TextOf("dv_infoDiasRsvID"))
 

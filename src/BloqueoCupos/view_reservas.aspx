@@ -23,20 +23,20 @@
   </p>
   <asp:GridView ID="grvReservasID" runat="server" AutoGenerateColumns="false" OnRowCommand="grvReservasID_RowCommand">
     <Columns>
-      <asp:BoundField DataField="id_reserva" HeaderText="N° Reserva" />
-      <asp:BoundField DataField="str_nroLocalizador" HeaderText="Localizador" />
-      <asp:BoundField DataField="str_nroVuelo" HeaderText="Vuelo" />
-      <asp:BoundField DataField="str_descripcion" HeaderText="Aerolínea" />
-      <asp:BoundField DataField="str_ruta" HeaderText="Ruta" />
-      <asp:BoundField DataField="int_cuposAsignados" HeaderText="Cupos asignados" />
-      <asp:BoundField DataField="int_cuposTomados" HeaderText="Cupos tomados" />
-      <asp:BoundField DataField="int_cuposRest" HeaderText="Cupos restantes" />
-      <asp:BoundField DataField="str_nombre" HeaderText="Asesor" />
-      <asp:BoundField DataField="dt_fecReg" HeaderText="Registro" />
-      <asp:BoundField DataField="dt_fecReserva" HeaderText="Fecha de reserva" DataFormatString="{0:dd/MM/yyyy}" />
-      <asp:BoundField DataField="str_estatus" HeaderText="Estatus" />
-      <asp:BoundField DataField="str_moneda" HeaderText="Moneda" />
-      <asp:BoundField DataField="str_observaciones" HeaderText="" />
+      <asp:BoundField DataField="id_reserva" HtmlEncode="false" HeaderText="N° Reserva" />
+      <asp:BoundField DataField="str_nroLocalizador" HtmlEncode="false" HeaderText="Localizador" />
+      <asp:BoundField DataField="str_nroVuelo" HtmlEncode="false" HeaderText="Vuelo" />
+      <asp:BoundField DataField="str_descripcion" HtmlEncode="false" HeaderText="Aerolínea" />
+      <asp:BoundField DataField="str_ruta" HtmlEncode="false" HeaderText="Ruta" />
+      <asp:BoundField DataField="int_cuposAsignados" HtmlEncode="false" HeaderText="Cupos asignados" />
+      <asp:BoundField DataField="int_cuposTomados" HtmlEncode="false" HeaderText="Cupos tomados" />
+      <asp:BoundField DataField="int_cuposRest" HtmlEncode="false" HeaderText="Cupos restantes" />
+      <asp:BoundField DataField="str_nombre" HtmlEncode="false" HeaderText="Asesor" />
+      <asp:BoundField DataField="dt_fecReg" HtmlEncode="false" HeaderText="Registro" />
+      <asp:BoundField DataField="dt_fecReserva" HtmlEncode="false" HeaderText="Fecha de reserva" DataFormatString="{0:dd/MM/yyyy}" />
+      <asp:BoundField DataField="str_estatus" HtmlEncode="false" HeaderText="Estatus" />
+      <asp:BoundField DataField="str_moneda" HtmlEncode="false" HeaderText="Moneda" />
+      <asp:BoundField DataField="str_observaciones" HtmlEncode="false" HeaderText="" />
       <asp:ButtonField CommandName="editReg" Text="Ver" />
     </Columns>
   </asp:GridView>
