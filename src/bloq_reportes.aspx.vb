@@ -70,6 +70,8 @@ Public Class bloq_reportes : Inherits System.Web.UI.Page
 
                 dt = Nothing
                 grvBloqEmitidosID.EmptyDataText = "No hay Registros"
+                grvBloqEmitidosID.DataSource = New DataTable
+                grvBloqEmitidosID.DataBind()
             End If
         Catch ex As Exception
 

@@ -4,7 +4,7 @@
 <head runat="server"><meta charset="utf-8" /><title>Prueba de grilla</title></head>
 <body>
 <form id="form1" runat="server">
-  <asp:GridView ID="gvCustomers" runat="server" EmptyDataText="Sin clientes" />
+  <asp:GridView ID="gvCustomers" runat="server" />
   <p><label>Nombre <asp:TextBox ID="txtName" runat="server" /></label>
      <label>País <asp:TextBox ID="txtCountry" runat="server" /></label>
      <asp:Button ID="btnAdd" runat="server" Text="Agregar" /></p>
