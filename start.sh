@@ -27,7 +27,7 @@ grep -q "dbserver.example" /etc/hosts || echo "127.0.0.1 dbserver.example db.exa
 dotnet build "$root/src/appFuerzaVenta.vbproj" -nologo -v q
 dotnet build "$root/stubs/SqlServerStandIn" -c Release -nologo -v q
 
-rm -rf "$run" && mkdir -p "$run/pg" "$run/tmp"
+rm -rf "$run" && mkdir -p "$run/pg" "$run/tmp" "$run/adjuntos/RegxPax"
 [ "$(id -u)" = 0 ] && chown postgres "$run/pg"
 as_pg initdb -D "$run/pg" -U postgres -A trust --encoding=UTF8 --locale=C.UTF-8 >/dev/null
 as_pg pg_ctl -D "$run/pg" -l "$run/pg/log" -w -o "-p $pgport -k $run/pg -c listen_addresses=127.0.0.1 -c datestyle='ISO, DMY'" start >/dev/null

@@ -1,6 +1,6 @@
 Public Class archivos
     Inherits System.Web.UI.Page
-    Public str_rutFileNew As String = "C:\Bloqueos_QV\Adjuntos\RegxPax\"
+    Public str_rutFileNew As String = System.Web.Configuration.WebConfigurationManager.AppSettings("RutaAdjuntos")
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Session("bitLogin") = True Then
@@ -33,8 +33,7 @@ Public Class archivos
                 str_archivos = My.Computer.FileSystem.GetFiles(strNuevaRuta)
 
                 For Each foundFile As String In str_archivos
-                    strAuxiliar = Split(foundFile.ToString, "\")
-                    str_temp_pax = strAuxiliar(5)
+                    str_temp_pax = IO.Path.GetFileName(foundFile)
                     dt_archivos.Rows.Add(str_temp_pax)
                 Next
 

@@ -6,7 +6,7 @@ Imports System.Web.UI.WebControls
 Public Class view_reservas
     Inherits System.Web.UI.Page
     Private objRequest As New request
-    Public str_rutFileNew As String = "C:\Bloqueos_QV\Adjuntos\RegxPax\"
+    Public str_rutFileNew As String = System.Web.Configuration.WebConfigurationManager.AppSettings("RutaAdjuntos")
 
 
 
@@ -509,7 +509,7 @@ Public Class view_reservas
                         fullpath = str_rutFileNew & id_pax
 
                         Dim strNombreArchivo As String = IO.Path.GetFileName(Uplad.FileName)
-                        Dim strCarpeta As String = IO.Path.GetFullPath(fullpath).TrimEnd("\"c) & "\"
+                        Dim strCarpeta As String = IO.Path.GetFullPath(fullpath).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
                         Dim strDestino As String = IO.Path.GetFullPath(IO.Path.Combine(strCarpeta, strNombreArchivo))
 
                         If String.IsNullOrEmpty(strNombreArchivo) OrElse Not strDestino.StartsWith(strCarpeta, StringComparison.OrdinalIgnoreCase) OrElse strDestino.Length <= strCarpeta.Length Then

@@ -49,7 +49,9 @@ Public Class WebSession
             For Each kv In files
                 Dim part As New ByteArrayContent(If(kv.Value Is Nothing, New Byte() {}, Text.Encoding.UTF8.GetBytes(kv.Value)))
                 part.Headers.ContentType = New Headers.MediaTypeHeaderValue(If(kv.Value Is Nothing, "application/octet-stream", "text/plain"))
-                multi.Add(part, kv.Key.Split("|"c)(0), If(kv.Key.Contains("|"), kv.Key.Split("|"c)(1), ""))
+                ' A browser sends filename="" when no file is chosen.
+                part.Headers.ContentDisposition = New Headers.ContentDispositionHeaderValue("form-data") With {.Name = """" & kv.Key.Split("|"c)(0) & """", .FileName = """" & kv.Key.Split("|"c)(1) & """"}
+                multi.Add(part)
             Next
             content = multi
         End If
