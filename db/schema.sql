@@ -115,24 +115,7 @@ CREATE TABLE dbo.FV_BlqCupos_RegPaxCupos (
 
 -- Backup copy of the passenger rows: same columns; every new passenger row is copied here, and
 -- the code updates both tables alike.
-CREATE TABLE dbo.FV_BlqCupos_RegPaxCupos_BK (
-    id_pax               integer PRIMARY KEY,
-    int_nroReserva       integer,
-    str_apellidos        varchar(100),
-    str_nombres          varchar(100),
-    int_cedula           integer,
-    int_telefono         varchar(20),
-    id_status            integer,
-    dt_fecRegistro       timestamp,
-    str_registro         varchar(100),
-    str_localizador      varchar(20),
-    dt_fecha_nacimiento  timestamp,
-    int_moneda           integer,
-    str_codFactCliente   varchar(20),
-    str_boleto           varchar(30),
-    str_noFactura        varchar(30),
-    Localizador_Kiu      varchar(20)
-);
+CREATE TABLE dbo.FV_BlqCupos_RegPaxCupos_BK (LIKE dbo.FV_BlqCupos_RegPaxCupos, PRIMARY KEY (id_pax));
 
 CREATE FUNCTION dbo.fv_regpaxcupos_copia_bk() RETURNS trigger LANGUAGE plpgsql AS $$
 BEGIN
