@@ -2,18 +2,12 @@ Imports Xunit
 
 Public Class AccountTests
 
-    Private Shared Function Fields(ParamArray pairs As String()) As Dictionary(Of String, String)
-        Dim d As New Dictionary(Of String, String)
-        For i = 0 To pairs.Length - 1 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
-        Return d
-    End Function
-
     <Fact>
     Public Sub PayrollEmployeeRegistersAndLogsIn()
         Db.Rows("delete from maestro_seguridad.maestro_usuarios where int_cedula = 12345678")
         Dim web As New WebSession()
         web.Get("/Registro.aspx")
-        web.PostBack("btnRegID", Fields("txt_cedulaID", "12345678", "inpClaveID", "nueva1", "inpClaveBID", "nueva1"))
+        web.PostBack("btnRegID", WebSession.Fields("txt_cedulaID", "12345678", "inpClaveID", "nueva1", "inpClaveBID", "nueva1"))
         Assert.EndsWith("/login.aspx", web.Url.AbsolutePath)
         Dim row = Db.Rows("select str_nombre, str_correo from maestro_seguridad.maestro_usuarios where int_cedula = 12345678").Single()
         Assert.Equal("María Rodríguez", CStr(row(0)))
@@ -27,7 +21,7 @@ Public Class AccountTests
         Db.Rows("delete from maestro_seguridad.maestro_usuarios where int_cedula = 123")
         Dim web As New WebSession()
         web.Get("/Registro.aspx")
-        web.PostBack("btnRegID", Fields("inpFreeID", "on", "txt_codSiproID", "123", "txt_emailFreeID", "libre@correo.example", "inpClaveID", "libre1", "inpClaveBID", "libre1"))
+        web.PostBack("btnRegID", WebSession.Fields("inpFreeID", "on", "txt_codSiproID", "123", "txt_emailFreeID", "libre@correo.example", "inpClaveID", "libre1", "inpClaveBID", "libre1"))
         Assert.EndsWith("/login.aspx", web.Url.AbsolutePath)
         Assert.Equal("libre@correo.example", CStr(Db.Scalar("select str_correo from maestro_seguridad.maestro_usuarios where int_cedula = 123")))
         web.LogIn("123", "libre1")
@@ -41,7 +35,7 @@ Public Class AccountTests
     Public Sub RegistrationRefusals(cedula As String, clave As String, clave2 As String, message As String)
         Dim web As New WebSession()
         web.Get("/Registro.aspx")
-        web.PostBack("btnRegID", Fields("txt_cedulaID", cedula, "inpClaveID", clave, "inpClaveBID", clave2))
+        web.PostBack("btnRegID", WebSession.Fields("txt_cedulaID", cedula, "inpClaveID", clave, "inpClaveBID", clave2))
         Assert.Equal(message, web.TextOf("lbl_errorID"))
     End Sub
 
@@ -50,7 +44,7 @@ Public Class AccountTests
         Dim before = CLng(Db.Scalar("select count(*) from dbo.fv_outbox"))
         Dim web As New WebSession()
         web.Get("/recuperarclave.aspx")
-        web.PostBack("btnRegID", Fields("txt_cedulaID", "10000001"))
+        web.PostBack("btnRegID", WebSession.Fields("txt_cedulaID", "10000001"))
         Assert.Equal("Se ha enviado la clave de acceso a su correo.", web.TextOf("lbl_RegOkID"))
         Dim mail = Db.Rows("select receptor, mensaje from dbo.fv_outbox order by id desc limit 1").Single()
         Assert.Equal(before + 1, CLng(Db.Scalar("select count(*) from dbo.fv_outbox")))
@@ -58,7 +52,7 @@ Public Class AccountTests
         Assert.Contains("Clave: clave1", CStr(mail(1)))
 
         web.Get("/recuperarclave.aspx")
-        web.PostBack("btnRegID", Fields("txt_cedulaID", "99999999"))
+        web.PostBack("btnRegID", WebSession.Fields("txt_cedulaID", "99999999"))
         Assert.Equal("Sus datos no se encuentran registrados. Por favor registrese en aplicación.", web.TextOf("lbl_errorID"))
     End Sub
 

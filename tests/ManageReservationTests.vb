@@ -3,12 +3,6 @@ Imports Xunit
 
 Public Class ManageReservationTests
 
-    Private Shared Function F(ParamArray pairs As String()) As Dictionary(Of String, String)
-        Dim d As New Dictionary(Of String, String)
-        For i = 0 To pairs.Length - 1 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
-        Return d
-    End Function
-
     Private Shared _count As Integer
     Private Shared Function Cedula() As String
         _count += 1
@@ -18,14 +12,14 @@ Public Class ManageReservationTests
     ''' <summary>Lists with the given query type and currency and returns the first column of the grid's rows.</summary>
     Private Shared Function List(web As WebSession, tipo As String, moneda As String) As List(Of String)
         web.Get("/BloqueoCupos/view_reservas.aspx")
-        web.PostBack("btnConsultaID", F("lstReportesID", tipo, "lstMonedaID", moneda))
+        web.PostBack("btnConsultaID", WebSession.Fields("lstReportesID", tipo, "lstMonedaID", moneda))
         Return Regex.Matches(web.Html, "<tr>\s*<td[^>]*>([^<]*)</td>\s*<td[^>]*>([^<]*)<").Select(Function(m) m.Groups(If(tipo = "1", 1, 2)).Value).ToList()
     End Function
 
     ''' <summary>Opens a reservation's modal from the reservations list.</summary>
     Private Shared Sub Open(web As WebSession, id As Integer)
         Dim ids = List(web, "1", "0")
-        web.PostBack("grvReservasID", F("__EVENTARGUMENT", "editReg$" & ids.IndexOf(CStr(id))))
+        web.PostBack("grvReservasID", WebSession.Fields("__EVENTARGUMENT", "editReg$" & ids.IndexOf(CStr(id))))
     End Sub
 
     <Fact>
@@ -63,7 +57,7 @@ Public Class ManageReservationTests
         Assert.Contains(">" & pax & "<", web.Html)
 
         Dim mails = CLng(Db.Scalar("select count(*) from dbo.fv_outbox"))
-        web.PostBack("grvPaxCupoID$ctl02$lnkActCupoID", F("grvPaxCupoID$ctl02$lstStatusCupoID", "4"))
+        web.PostBack("grvPaxCupoID$ctl02$lnkActCupoID", WebSession.Fields("grvPaxCupoID$ctl02$lstStatusCupoID", "4"))
         Assert.Equal(4, CInt(Db.Scalar("select id_status from dbo.fv_blqcupos_regpaxcupos where int_nroreserva = $1", id)))
         Assert.Equal(5, CInt(Db.Scalar("select int_cuposrest from dbo.fv_bloqcupos_cuposxlocalizador where str_localizador = $1", locator)))
         Assert.Equal(0, CInt(Db.Scalar("select int_cupostomados from dbo.fv_bloqcupos_reservas where id_reserva = $1", id)))
@@ -77,12 +71,12 @@ Public Class ManageReservationTests
         web.LogIn("10000001", "clave1")
         Dim id = ReservaTests.Reserve(web, Cedula())
         Open(web, id)
-        web.PostBack("grvPaxCupoID", F("__EVENTARGUMENT", "Edit$0"))
-        web.PostBack("grvPaxCupoID", F("__EVENTARGUMENT", "Cancel$0"))
+        web.PostBack("grvPaxCupoID", WebSession.Fields("__EVENTARGUMENT", "Edit$0"))
+        web.PostBack("grvPaxCupoID", WebSession.Fields("__EVENTARGUMENT", "Cancel$0"))
         Assert.DoesNotContain("txt_EditNombreID", web.Html)
 
-        web.PostBack("grvPaxCupoID", F("__EVENTARGUMENT", "Edit$0"))
-        web.PostBack("grvPaxCupoID$ctl02$ctl00", F("grvPaxCupoID$ctl02$txt_EditNombreID", "Nombre Nuevo", "grvPaxCupoID$ctl02$txt_EditTlfnoID", "02125550000", "grvPaxCupoID$ctl02$txt_EditfecNacID", "02/03/1990", "grvPaxCupoID$ctl02$txt_boletoID", "B-77"))
+        web.PostBack("grvPaxCupoID", WebSession.Fields("__EVENTARGUMENT", "Edit$0"))
+        web.PostBack("grvPaxCupoID$ctl02$ctl00", WebSession.Fields("grvPaxCupoID$ctl02$txt_EditNombreID", "Nombre Nuevo", "grvPaxCupoID$ctl02$txt_EditTlfnoID", "02125550000", "grvPaxCupoID$ctl02$txt_EditfecNacID", "02/03/1990", "grvPaxCupoID$ctl02$txt_boletoID", "B-77"))
         Assert.Equal("La actualización del registro fue correcta.", web.TextOf("lbl_RegOkID"))
         Dim row = Db.Rows("select str_nombres, int_telefono, dt_fecha_nacimiento, str_boleto from dbo.fv_blqcupos_regpaxcupos where int_nroreserva = $1", id).Single()
         Assert.Equal({"Nombre Nuevo", "02125550000", "1990-03-02", "B-77"}, {CStr(row(0)), CStr(row(1)), CDate(row(2)).ToString("yyyy-MM-dd"), CStr(row(3))})
@@ -96,12 +90,12 @@ Public Class ManageReservationTests
         Open(web, id)
         Dim add = Regex.Match(web.Html, "name=""(grvAdPaxID\$ctl03\$btnAddID)""").Groups(1).Value
         Dim nuevo = Cedula()
-        web.PostBack("", F("grvAdPaxID$ctl02$txtNamePaxID", "Ana", "grvAdPaxID$ctl02$txtApellPaxID", "Luz", "grvAdPaxID$ctl02$txtDniPaxID", nuevo, "grvAdPaxID$ctl02$txtTlfnoPaxID", "0414", add, "Agregar fila"))
-        web.PostBack("", F("grvAdPaxID$ctl03$txtNamePaxID", "Beto", "grvAdPaxID$ctl03$txtApellPaxID", "Luz", "grvAdPaxID$ctl03$txtDniPaxID", Cedula(), "grvAdPaxID$ctl03$txtTlfnoPaxID", "0414", "grvAdPaxID$ctl04$btnSaveID", "Guardar pasajeros"))
+        web.PostBack("", WebSession.Fields("grvAdPaxID$ctl02$txtNamePaxID", "Ana", "grvAdPaxID$ctl02$txtApellPaxID", "Luz", "grvAdPaxID$ctl02$txtDniPaxID", nuevo, "grvAdPaxID$ctl02$txtTlfnoPaxID", "0414", add, "Agregar fila"))
+        web.PostBack("", WebSession.Fields("grvAdPaxID$ctl03$txtNamePaxID", "Beto", "grvAdPaxID$ctl03$txtApellPaxID", "Luz", "grvAdPaxID$ctl03$txtDniPaxID", Cedula(), "grvAdPaxID$ctl03$txtTlfnoPaxID", "0414", "grvAdPaxID$ctl04$btnSaveID", "Guardar pasajeros"))
         Assert.Equal("La cantidad de pasajeros no puede ser mayor a la cantidad de cupos asigandos.", web.TextOf("lbl_errorID"))
 
-        web.PostBack("grvAdPaxID", F("__EVENTARGUMENT", "Delete$1"))
-        web.PostBack("", F("grvAdPaxID$ctl03$btnSaveID", "Guardar pasajeros"))
+        web.PostBack("grvAdPaxID", WebSession.Fields("__EVENTARGUMENT", "Delete$1"))
+        web.PostBack("", WebSession.Fields("grvAdPaxID$ctl03$btnSaveID", "Guardar pasajeros"))
         Assert.Equal("Los cupos fueron agregados correctamente.", web.TextOf("lbl_RegOkID"))
         Assert.Equal("Ana", CStr(Db.Scalar("select str_nombres from dbo.fv_blqcupos_regpaxcupos where int_nroreserva = $1 and int_cedula = $2", id, CInt(nuevo))))
         Assert.Contains(">" & nuevo & "<", web.Html)
@@ -113,7 +107,7 @@ Public Class ManageReservationTests
         web.LogIn("10000001", "clave1")
         Dim id = ReservaTests.Reserve(web, Cedula())
         Open(web, id)
-        web.PostBack("lnk_editLocKiuID", F("inpLocalKiuID", "KIU" & id))
+        web.PostBack("lnk_editLocKiuID", WebSession.Fields("inpLocalKiuID", "KIU" & id))
         Assert.Equal("KIU" & id, CStr(Db.Scalar("select localizador_kiu from dbo.fv_blqcupos_regpaxcupos where int_nroreserva = $1", id)))
         Assert.Equal("KIU" & id, web.ValueOf("inpLocalKiuID"))
 

@@ -4,12 +4,6 @@ Imports Xunit
 
 Public Class ReportsTests
 
-    Private Shared Function Fields(ParamArray pairs As String()) As Dictionary(Of String, String)
-        Dim d As New Dictionary(Of String, String)
-        For i = 0 To pairs.Length - 1 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
-        Return d
-    End Function
-
     ''' <summary>The data rows of the page's grid, each as its decoded cell texts.</summary>
     Private Shared Function GridRows(html As String) As List(Of String())
         Return Regex.Matches(html, "<tr>\s*(<td>.*?)</tr>", RegexOptions.Singleline).
@@ -43,7 +37,7 @@ Public Class ReportsTests
             web.LogIn("10000001", "clave1")
             web.Get("/BloqueoCupos/bloq_reportes.aspx")
             Dim show = Function(report As String, currency As String) As String()()
-                           web.PostBack("btnConsultaID", Fields("lstReportesID", report, "lstMonedaID", currency))
+                           web.PostBack("btnConsultaID", WebSession.Fields("lstReportesID", report, "lstMonedaID", currency))
                            Dim rows = GridRows(web.Html)
                            Return {rows.FirstOrDefault(Function(r) r(1) = issued.ToString()), rows.FirstOrDefault(Function(r) r(1) = reserved.ToString())}
                        End Function

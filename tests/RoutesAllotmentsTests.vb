@@ -4,12 +4,6 @@ Imports Xunit
 ''' <summary>Routes (confg_ruta.aspx) and allotments per locator (RsvConfig.aspx).</summary>
 Public Class RoutesAllotmentsTests
 
-    Private Shared Function F(ParamArray pairs As String()) As Dictionary(Of String, String)
-        Dim d As New Dictionary(Of String, String)
-        For i = 0 To pairs.Length - 1 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
-        Return d
-    End Function
-
     Private Shared Function Unique(prefix As String) As String
         Return prefix & Date.Now.ToString("HHmmssfff")
     End Function
@@ -28,7 +22,7 @@ Public Class RoutesAllotmentsTests
     End Function
 
     Private Shared Function RouteForm(ruta As String, salida As String) As Dictionary(Of String, String)
-        Return F("inpRtSiglaID", ruta, "inpRtDescrpID", "Prueba", "inpRtHoraSdaID", salida, "inpRtHoraLledaID", "09:15",
+        Return WebSession.Fields("inpRtSiglaID", ruta, "inpRtDescrpID", "Prueba", "inpRtHoraSdaID", salida, "inpRtHoraLledaID", "09:15",
                  "inpRtVueloID", "QA1", "lst_laID", "2", "lstMoneda", "2")
     End Function
 
@@ -46,7 +40,7 @@ Public Class RoutesAllotmentsTests
             web.Get("RegReserva.aspx")
             Assert.Contains(ruta, Options(web, "lst_rutaID"))
             web.Get("RsvConfig.aspx")
-            web.PostBack("rbtn_monedaID", F("rbtn_monedaID", "2"))
+            web.PostBack("rbtn_monedaID", WebSession.Fields("rbtn_monedaID", "2"))
             Assert.Contains($"<option value=""{row(0)}"">{ruta} 08:00-09:15</option>", web.Html)
         Finally
             Db.Rows("delete from dbo.fv_blqcupos_rutas where str_ruta = $1", ruta)
@@ -78,21 +72,21 @@ Public Class RoutesAllotmentsTests
         Assert.DoesNotContain("68", bsf)
         Assert.DoesNotContain("2", bsf) ' currency 1 and active, but id_ruta is not above 65
 
-        web.PostBack("rbtn_monedaID", F("rbtn_monedaID", "2"))
+        web.PostBack("rbtn_monedaID", WebSession.Fields("rbtn_monedaID", "2"))
         Dim usd = Options(web, "lst_rutaID")
         Assert.Contains("68", usd)
         Assert.Contains("69", usd)
         Assert.DoesNotContain("66", usd)
 
-        web.PostBack("lst_rutaID", F("lst_rutaID", "69"))
+        web.PostBack("lst_rutaID", WebSession.Fields("lst_rutaID", "69"))
         Assert.Equal("120.50", web.ValueOf("inp_tarifaID"))
     End Sub
 
     ''' <summary>Route 66 (currency 1, fare 85) with IVA 10, tax 5, commission 10 % and the given fee.</summary>
     Private Shared Function Allotment(loc As String, cupos As String, fee As String) As WebSession
         Dim web = Page("/BloqueoCupos/RsvConfig.aspx")
-        web.PostBack("lst_rutaID", F("lst_rutaID", "66"))
-        Dim form = F("inpLocalizadorID", loc, "inp_cuposID", cupos, "lst_laID", "2", "inp_vueloID", "VS205",
+        web.PostBack("lst_rutaID", WebSession.Fields("lst_rutaID", "66"))
+        Dim form = WebSession.Fields("inpLocalizadorID", loc, "inp_cuposID", cupos, "lst_laID", "2", "inp_vueloID", "VS205",
                      "txt_fechaID", Date.Today.AddDays(300).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture),
                      "txt_ivaTKtID", "10", "txt_taxTktID", "5", "txt_porcCmsnID", "10", "txt_servFeeID", fee)
         If fee <> "" Then web.PostBack("txt_servFeeID", form)
@@ -104,8 +98,8 @@ Public Class RoutesAllotmentsTests
     Public Sub ServiceFeeGivesTheInvoiceFigures()
         Dim web = Page("/BloqueoCupos/RsvConfig.aspx")
         Assert.Contains("__doPostBack(\&#39;txt_servFeeID", web.Html)
-        web.PostBack("lst_rutaID", F("lst_rutaID", "66"))
-        web.PostBack("txt_servFeeID", F("txt_ivaTKtID", "10", "txt_taxTktID", "5", "txt_porcCmsnID", "10", "txt_servFeeID", "50"))
+        web.PostBack("lst_rutaID", WebSession.Fields("lst_rutaID", "66"))
+        web.PostBack("txt_servFeeID", WebSession.Fields("txt_ivaTKtID", "10", "txt_taxTktID", "5", "txt_porcCmsnID", "10", "txt_servFeeID", "50"))
         Assert.Equal("85.00", web.TextOf("lblClnt_TarifaID"))
         Assert.Equal("10.00", web.TextOf("lblProv_ComsnID"))
         Assert.Equal("1.20", web.TextOf("lblProv_IvaComsnID"))

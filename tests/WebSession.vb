@@ -16,6 +16,13 @@ Public Class WebSession
     Public Property Location As String
     Public Property Body As Byte()
 
+    ''' <summary>Form fields from name/value pairs: Fields("a", "1", "b", "2").</summary>
+    Public Shared Function Fields(ParamArray pairs As String()) As Dictionary(Of String, String)
+        Dim d As New Dictionary(Of String, String)
+        For i = 0 To pairs.Length - 1 Step 2 : d(pairs(i)) = pairs(i + 1) : Next
+        Return d
+    End Function
+
     Public Sub New()
         _client = New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = False}) With {.Timeout = TimeSpan.FromMinutes(3)}
     End Sub

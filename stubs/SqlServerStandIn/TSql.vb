@@ -240,18 +240,7 @@ Friend Module TSql
             End If
         Next
         Dim text = sql.ToString().Trim()
-        If limit IsNot Nothing Then
-            If limit.Kind = TokenKind.Variable Then
-                Dim index = st.Parameters.FindIndex(Function(p) String.Equals(p, limit.Value, StringComparison.OrdinalIgnoreCase))
-                If index < 0 Then
-                    st.Parameters.Add(limit.Value)
-                    index = st.Parameters.Count - 1
-                End If
-                text &= " LIMIT $" & (index + 1)
-            Else
-                text &= " LIMIT " & limit.Text
-            End If
-        End If
+        If limit IsNot Nothing Then text &= " LIMIT " & limit.Text
         st.Sql = text
         Return st
     End Function
@@ -408,7 +397,7 @@ Friend Module TSql
             limit = tokens(v)
             last = v
         End If
-        If limit.Kind <> TokenKind.Number AndAlso limit.Kind <> TokenKind.Variable Then Return Nothing
+        If limit.Kind <> TokenKind.Number Then Return Nothing
         tokens.RemoveRange(topAt, last - topAt + 1)
         Return limit
     End Function
