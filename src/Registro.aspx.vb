@@ -40,7 +40,7 @@ Public Class registro
                     vl_str_sql = "select Nombres + ' ' + Apellidos as Nombre,Email from ""nomina.example\NOMINASQL"".NOMDB.dbo.ViewEmpleadosQV where REPLACE(CedulaDeIdentidad,'.','') = @codigo"
                 End If
 
-                Dim objAdp As New SqlDataAdapter(vl_str_sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<clave>")
+                Dim objAdp As New SqlDataAdapter(vl_str_sql, _str_Conexion)
                 objAdp.SelectCommand.Parameters.AddWithValue("@codigo", If(inpFreeID.Checked, txt_codSiproID.Text, vl_strCedula))
                 Dim dtTbl As New DataTable
                 Try
@@ -93,7 +93,7 @@ Public Class registro
             vl_int_cedula = CInt(txt_cedulaID.Text)
         End If
         vl_str_sql = "insert into Maestro_Seguridad.dbo.Maestro_Usuarios(int_cedula,str_nombre,str_clave,int_rol,bit_status,str_correo,fecha_creacion,str_registro,nomina) values(@cedula,@nombre,@clave,'4','True',@correo,@fecha,@registro,@nomina )"
-        Dim objAdp As New SqlDataAdapter(vl_str_sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<clave>")
+        Dim objAdp As New SqlDataAdapter(vl_str_sql, _str_Conexion)
         objAdp.SelectCommand.Parameters.AddWithValue("@cedula", vl_int_cedula)
         objAdp.SelectCommand.Parameters.AddWithValue("@nombre", If(str_nombre, ""))
         objAdp.SelectCommand.Parameters.AddWithValue("@clave", If(str_clave, ""))
@@ -121,14 +121,15 @@ Public Class registro
         EmpVal = False
         vl_str_sql = Nothing
         vl_int_cedula = 0
+        ' Text that is not a whole number matches no user (0) and gets the lookup's own message.
         If inpFreeID.Checked Then
-            vl_int_cedula = CInt(txt_codSiproID.Text)
+            Integer.TryParse(txt_codSiproID.Text, vl_int_cedula)
         Else
-            vl_int_cedula = CInt(txt_cedulaID.Text)
+            Integer.TryParse(txt_cedulaID.Text, vl_int_cedula)
         End If
 
         vl_str_sql = "select * from Maestro_Seguridad.dbo.Maestro_Usuarios where int_cedula = @cedula"
-        Dim objAdp As New SqlDataAdapter(vl_str_sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<clave>")
+        Dim objAdp As New SqlDataAdapter(vl_str_sql, _str_Conexion)
         objAdp.SelectCommand.Parameters.AddWithValue("@cedula", vl_int_cedula)
         Dim objdt As New DataTable
         Try

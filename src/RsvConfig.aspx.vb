@@ -30,7 +30,7 @@ Public Class RsvConfig
         Dim dtLineas As DataTable
         strQuery = "select * from dbo.Fv_BlqCupos_Aerolineas"
 
-        sdaLineas = New SqlClient.SqlDataAdapter(strQuery, "Data Source=db.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=CHANGE_ME")
+        sdaLineas = New SqlClient.SqlDataAdapter(strQuery, _str_Conexion)
         dtLineas = New DataTable
         Try
             sdaLineas.Fill(dtLineas)
@@ -63,7 +63,7 @@ Public Class RsvConfig
         Dim dtRutas As DataTable
         ' intTipoMoneda is an Integer, so only digits are concatenated into the SQL text.
         strQuery = "select id_ruta, str_ruta + ' ' + str_hora_salida + '-' + str_hora_llegada as ruta, str_ruta from dbo.Fv_BlqCupos_Rutas where bit_activo = 1 and int_moneda = " & intTipoMoneda & " and id_ruta > 65  order by str_ruta asc "
-        sdaRutas = New SqlClient.SqlDataAdapter(strQuery, "Data Source=db.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=CHANGE_ME")
+        sdaRutas = New SqlClient.SqlDataAdapter(strQuery, _str_Conexion)
         dtRutas = New DataTable
         Try
             sdaRutas.Fill(dtRutas)
@@ -77,6 +77,7 @@ Public Class RsvConfig
                 lst_rutaID.Items.Insert(0, "Seleccione la ruta")
             Else
                 dtRutas = Nothing
+                lst_rutaID.Items.Clear()
                 lst_rutaID.Items.Insert(0, "No hay datos")
 
             End If
@@ -113,7 +114,7 @@ Public Class RsvConfig
         strQuery = Nothing
 
         strQuery = "select * from dbo.Fv_BloqCupos_CuposxLocalizador where str_localizador = @localizador"
-        sdaReg = New SqlClient.SqlDataAdapter(strQuery, "Data Source=db.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=CHANGE_ME")
+        sdaReg = New SqlClient.SqlDataAdapter(strQuery, _str_Conexion)
         sdaReg.SelectCommand.Parameters.AddWithValue("@localizador", If(strLocalizador, ""))
 
         dtRegs = New DataTable
@@ -151,12 +152,13 @@ Public Class RsvConfig
 
 
         strLocalizador = inpLocalizadorID.Value
-        intCupos = inp_cuposID.Value
+        ' Empty fields and the lists' placeholders leave 0 (or no date), which the checks below refuse.
+        Integer.TryParse(inp_cuposID.Value, intCupos)
 
-        dtFechaRes = txt_fechaID.Text
-        intLA = lst_laID.SelectedValue
+        Date.TryParse(txt_fechaID.Text, dtFechaRes)
+        Integer.TryParse(lst_laID.SelectedValue, intLA)
         strVuelo = inp_vueloID.Value
-        intRuta = lst_rutaID.SelectedValue
+        Integer.TryParse(lst_rutaID.SelectedValue, intRuta)
         intMoneda = rbtn_monedaID.SelectedValue
 
         If strLocalizador Is Nothing Or strLocalizador = "" Then
@@ -174,6 +176,21 @@ Public Class RsvConfig
             dv_regOkID.Visible = False
             dv_errorID.Visible = True
             lbl_errorID.Text = "Debe seleccionar el tipo de moneda."
+
+        ElseIf intLA = 0 Then
+            dv_regOkID.Visible = False
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Debe seleccionar una línea aérea."
+
+        ElseIf intRuta = 0 Then
+            dv_regOkID.Visible = False
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Debe seleccionar una ruta."
+
+        ElseIf dtFechaRes = Nothing Then
+            dv_regOkID.Visible = False
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Debe elegir una fecha de reserva."
 
         ElseIf VerificarLocalizador() = True Then
 
@@ -211,7 +228,7 @@ Public Class RsvConfig
 
             Dim sdaReg As SqlClient.SqlDataAdapter
             Dim dtRegs As DataTable
-            sdaReg = New SqlClient.SqlDataAdapter(strQuery, "Data Source=db.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=CHANGE_ME")
+            sdaReg = New SqlClient.SqlDataAdapter(strQuery, _str_Conexion)
             With sdaReg.SelectCommand.Parameters
                 .AddWithValue("@localizador", strLocalizador)
                 .AddWithValue("@cupos", CStr(intCupos))
@@ -257,7 +274,7 @@ Public Class RsvConfig
         Dim sdaTarifa As SqlClient.SqlDataAdapter
         Dim dtTarifa As DataTable
         strQuery = "select dc_tarifa from dbo.Fv_BlqCupos_Rutas where id_ruta = @ruta and bit_activo = 1 "
-        sdaTarifa = New SqlClient.SqlDataAdapter(strQuery, "Data Source=db.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=CHANGE_ME")
+        sdaTarifa = New SqlClient.SqlDataAdapter(strQuery, _str_Conexion)
         sdaTarifa.SelectCommand.Parameters.AddWithValue("@ruta", If(lst_rutaID.SelectedValue, ""))
         dtTarifa = New DataTable
         Try
@@ -280,25 +297,26 @@ Public Class RsvConfig
 
     ''' <summary>
     ''' Recomputes every client, provider and commission figure from the form inputs and writes them
-    ''' to the labels and cells. It only runs when the service fee text changes.
+    ''' to the labels and cells. It runs when the service fee text changes, and when the route
+    ''' changes once the figures have been computed.
     ''' </summary>
     Sub FTU_Calculos()
-        ' FormatNumber rejects empty or non-numeric text with an exception, and nothing here
-        ' catches it. All five input fields must hold numbers before this runs.
-        Dim dblTarifa As Double = FormatNumber(inp_tarifaID.Value, 2)
+        ' An empty input field counts as 0; FormatNumber rejects other non-numeric text with an
+        ' exception, and nothing here catches it.
+        Dim dblTarifa As Double = FormatNumber(If(inp_tarifaID.Value = "", "0", inp_tarifaID.Value), 2)
         tdTfaTkt_MntNtProvID.InnerText = FormatNumber(dblTarifa, 2)
-        Dim dblIvaTkt As Double = FormatNumber(txt_ivaTKtID.Value, 2)
+        Dim dblIvaTkt As Double = FormatNumber(If(txt_ivaTKtID.Value = "", "0", txt_ivaTKtID.Value), 2)
         tdIvaTkt_MntNtProvID.InnerText = FormatNumber(dblIvaTkt, 2)
-        Dim dblTaxTkt As Double = FormatNumber(txt_taxTktID.Value, 2)
+        Dim dblTaxTkt As Double = FormatNumber(If(txt_taxTktID.Value = "", "0", txt_taxTktID.Value), 2)
         tdTaxTkt_MntNtProvID.InnerText = FormatNumber(dblTaxTkt, 2)
-        Dim dblComsn As Double = FormatNumber(txt_porcCmsnID.Value, 2)
+        Dim dblComsn As Double = FormatNumber(If(txt_porcCmsnID.Value = "", "0", txt_porcCmsnID.Value), 2)
         Dim dblTfaFact As Double = 0
         dblTfaFact = dblTarifa
         lblClnt_TarifaID.InnerText = FormatNumber(dblTfaFact, 2)
         Dim dblIvaFact As Double = 0
         dblIvaFact = dblIvaTkt
         lblClnt_IvaID.InnerText = FormatNumber(dblIvaFact, 2)
-        Dim dblServFeeFact As Double = FormatNumber(txt_servFeeID.Text, 2)
+        Dim dblServFeeFact As Double = FormatNumber(If(txt_servFeeID.Text = "", "0", txt_servFeeID.Text), 2)
         lblClnt_ServFeeID.InnerText = FormatNumber(dblServFeeFact, 2)
         Dim dblIvaServiceFact As Double = 0R
         ' Service fee tax is a fixed 12%; a fee of 50.00 gives 6.00.
@@ -373,8 +391,10 @@ Public Class RsvConfig
 
 
     Private Sub lst_rutaID_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lst_rutaID.SelectedIndexChanged
-        ' Picking a route fills in its fare but does not recompute the totals.
+        ' Picking a route fills in its fare, and recomputes the totals if they were computed for
+        ' the previous fare.
         LlenarTarifa()
+        If lblClnt_TotalFactID.InnerText <> "0.00" Then FTU_Calculos()
     End Sub
 
     Private Sub rbtn_monedaID_SelectedIndexChanged(sender As Object, e As EventArgs) Handles rbtn_monedaID.SelectedIndexChanged

@@ -31,6 +31,7 @@ Public Class Usuario
                    Optional ByVal intcargo As Integer = Nothing, _
                    Optional ByVal bitnom As Boolean = Nothing)
 
+        Me.id = intid
         Me.str_nombre = strnombre
         Me.str_apellido = strapellido
         Me.int_cedula = intcedula

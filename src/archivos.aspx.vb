@@ -75,7 +75,7 @@ Public Class archivos
 
                         dv_errordirectoryID.Visible = False
                         Dim str_rpta As String = ""
-                        Dim sfi As New IO.FileInfo(strNuevaRuta & "\" & IO.Path.GetFileName(name_archivo.Text))
+                        Dim sfi As New IO.FileInfo(strNuevaRuta & "\" & IO.Path.GetFileName(Server.HtmlDecode(name_archivo.Text)))
                         Response.Clear()
                         Response.ClearHeaders()
                         Response.ClearContent()
@@ -98,10 +98,11 @@ Public Class archivos
                 End If
             Else
                 dv_errordirectoryID.Visible = True
-                lbl_errordirectoryID.Text = "El directorio : " & str_exp & "no existe."
+                lbl_errordirectoryID.Text = "El directorio : " & Server.HtmlEncode(str_exp) & "no existe."
             End If
         Else
-            MsgBox("NO Entro")
+            dv_errordirectoryID.Visible = True
+            lbl_errordirectoryID.Text = "NO Entro"
         End If
 
     End Sub
@@ -129,7 +130,7 @@ Public Class archivos
         Dim strNuevaRuta As String = "C:\Users\obdavex\Documents\250615_sql_2.txt"
         Dim sfi As New IO.FileInfo(str_idpax)
         My.Computer.Network.DownloadFile(
- "C:\Bloqueos_QV\250615_sql_2.txt", strNuevaRuta)
+ "C:\Bloqueos_QV\250615_sql_2.txt", strNuevaRuta, "", "", False, 100000, True)
     End Sub
 
     Private Sub Button1_ServerClick(sender As Object, e As EventArgs) Handles Button1.ServerClick

@@ -48,7 +48,7 @@ Public Class bloq_reportes : Inherits System.Web.UI.Page
                "inner join Maestro_Seguridad.dbo.Maestro_Usuarios as MU on CP.str_registro = MU.int_cedula " &
                "inner join dbo.FV_BlqCupos_status as CS on CP.id_status = CS.id_status " &
               "where CP.dt_fecRegistro > CONVERT(DATE,'2019-10-23') " & strMoneda & IIf(lstReportesID.SelectedValue = 1, " and CP.id_status = 3 order by CR.dt_fecReserva desc", " order by CR.dt_fecReserva desc")
-        Dim da As New SqlDataAdapter(cSql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=<password>")
+        Dim da As New SqlDataAdapter(cSql, _str_Conexion)
         Dim dt As New DataTable
 
         Try
@@ -77,6 +77,8 @@ Public Class bloq_reportes : Inherits System.Web.UI.Page
 
             dt = Nothing
             grvBloqEmitidosID.EmptyDataText = "Error en la consulta"
+            grvBloqEmitidosID.DataSource = New DataTable
+            grvBloqEmitidosID.DataBind()
         End Try
     End Sub
 

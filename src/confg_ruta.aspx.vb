@@ -29,7 +29,7 @@ Public Class confg_ruta
 
         sql = "select * from dbo.Fv_BlqCupos_Aerolineas"
 
-        Dim da As SqlDataAdapter = New SqlDataAdapter(sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db-user>;Password=<db-password>")
+        Dim da As SqlDataAdapter = New SqlDataAdapter(sql, _str_Conexion)
 
         Dim dtTable As DataTable = New DataTable
 
@@ -51,7 +51,8 @@ Public Class confg_ruta
                 lst_laID.Items.Insert(0, "No hay datos")
             End If
         Catch ex As Exception
-
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Contacte al administrador del sistema."
         End Try
 
     End Sub
@@ -70,7 +71,7 @@ Public Class confg_ruta
               "from dbo.Fv_BlqCupos_Rutas AS RT " &
               "INNER JOIN dbo.Fv_BlqCupos_Aerolineas AS LA ON RT.int_la = LA.id_la " &
               "ORDER BY RT.id_ruta"
-        Dim da As SqlDataAdapter = New SqlDataAdapter(sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db-user>;Password=<db-password>")
+        Dim da As SqlDataAdapter = New SqlDataAdapter(sql, _str_Conexion)
 
         Dim dtTable As DataTable = New DataTable
 
@@ -92,7 +93,8 @@ Public Class confg_ruta
 
             End If
         Catch ex As Exception
-            grvRutas = Nothing
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Contacte al administrador del sistema."
         End Try
 
     End Sub
@@ -160,11 +162,17 @@ Public Class confg_ruta
         strDescripcion = inpRtDescrpID.Value
         strHoraSda = inpRtHoraSdaID.Value
         strHoraLlda = inpRtHoraLledaID.Value
-        ' This needs Session("User_CI") to be set. This read and the CInt conversions below run
+        ' This needs Session("User_CI") to be set. This read and the conversions below run
         ' before the Try.
         strRegistro = Session("User_CI").ToString
         strVuelo = inpRtVueloID.Value
-        intAerolinea = CInt(lst_laID.SelectedValue)
+        ' The list's placeholder (or its no-data item) is not an airline.
+        If Not Integer.TryParse(lst_laID.SelectedValue, intAerolinea) Then
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Debe seleccionar una línea aérea."
+            Activar_Tabs(2)
+            Exit Sub
+        End If
         intMoneda = CInt(lstMoneda.SelectedValue)
 
         sql = "INSERT INTO [dbo].[Fv_BlqCupos_Rutas]" &
@@ -183,7 +191,7 @@ Public Class confg_ruta
 
         ' Fill runs SelectCommand, which here holds the INSERT. Because no rows come back, only
         ' success or failure matters.
-        Dim da As SqlDataAdapter = New SqlDataAdapter(sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db-user>;Password=<db-password>")
+        Dim da As SqlDataAdapter = New SqlDataAdapter(sql, _str_Conexion)
         da.SelectCommand.Parameters.AddWithValue("@str_ruta", strSigla)
         da.SelectCommand.Parameters.AddWithValue("@str_descripcion", strDescripcion)
         da.SelectCommand.Parameters.AddWithValue("@str_hora_salida", strHoraSda)

@@ -1,9 +1,13 @@
 Public Module constante
 
     ''' <summary>
-    ''' A Const is copied into every caller at compile time, so changing it needs callers rebuilt.
+    ''' The connection string lives in Web.config (connectionStrings "FuerzaVenta"), not in the code.
     ''' </summary>
-    Public Const _str_Conexion As String = "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>"
+    Public ReadOnly Property _str_Conexion As String
+        Get
+            Return System.Web.Configuration.WebConfigurationManager.ConnectionStrings("FuerzaVenta").ConnectionString
+        End Get
+    End Property
 
     Public Const _int_IdPortal As Integer = 5
 

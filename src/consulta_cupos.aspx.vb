@@ -23,7 +23,7 @@ Public Class consulta_cupos
     End Sub
 
     Private Function GetData() As System.Data.DataTable
-        Using connection As New SqlConnection("Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db-user>;Password=<db-password>")
+        Using connection As New SqlConnection(_str_Conexion)
 
             ' There is no ORDER BY, so SQL Server decides which ten reservations are returned.
             Using command As New SqlCommand("select top(10) * from dbo.Fv_BloqCupos_Reservas")

@@ -19,7 +19,7 @@ Public Class login
                     " Maestro_Seguridad.dbo.Maestro_Usuarios where bit_status = 1 and int_cedula = @cedula and" & _
                    " str_clave = @clave"
 
-        Dim da As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+        Dim da As New SqlDataAdapter(strQuery, _str_Conexion)
         da.SelectCommand.Parameters.AddWithValue("@cedula", If(inpcedulaID.Value, String.Empty))
         da.SelectCommand.Parameters.AddWithValue("@clave", If(inppassID.Value, String.Empty))
         Dim dt As New DataTable

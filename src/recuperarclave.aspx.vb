@@ -24,7 +24,7 @@ Public Class recuperarclave
         " Maestro_Seguridad.dbo.Maestro_Usuarios where bit_status = 1 and int_cedula = @cedula"
 
 
-        Dim da As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+        Dim da As New SqlDataAdapter(strQuery, _str_Conexion)
         da.SelectCommand.Parameters.AddWithValue("@cedula", If(txt_cedulaID.Text, String.Empty))
         Dim dt As New DataTable
 

@@ -49,11 +49,15 @@ Public Class reportes
             Else
                 batchDataSet = Nothing
                 grvRptVentaDolID.EmptyDataText = "No hay Registros"
+                grvRptVentaDolID.DataSource = Nothing
+                grvRptVentaDolID.DataBind()
             End If
 
         Catch ex As Exception
             batchDataSet = Nothing
             grvRptVentaDolID.EmptyDataText = "Error en la consulta"
+            grvRptVentaDolID.DataSource = Nothing
+            grvRptVentaDolID.DataBind()
         End Try
 
     End Sub

@@ -15,7 +15,7 @@ Public Class request
             cmd.Parameters.AddWithValue("int_cedula", int_idcedula)
             cmd.Parameters.AddWithValue("str_clave", str_pass)
             cmd.CommandType = CommandType.StoredProcedure
-            cmd.Connection = New SqlConnection("Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+            cmd.Connection = New SqlConnection(_str_Conexion)
             cmd.Connection.Open()
 
             Dim dr As SqlDataReader
@@ -58,7 +58,7 @@ Public Class request
             Case 1 ' numero de reserva
                 sql = Nothing
                 sql = "select * from dbo.Fv_BloqCupos_Reservas where id_reserva = @int_noReserva"
-                da = New SqlDataAdapter(sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+                da = New SqlDataAdapter(sql, _str_Conexion)
                 da.SelectCommand.Parameters.AddWithValue("@int_noReserva", int_noReserva)
                 dt = New DataTable
                 Try
@@ -74,7 +74,7 @@ Public Class request
             Case 2  ' numero de localizador
                 sql = Nothing
                 sql = "select * from dbo.Fv_BloqCupos_Reservas where str_nroLocalizador = @str_noLocalizador"
-                da = New SqlDataAdapter(sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+                da = New SqlDataAdapter(sql, _str_Conexion)
                 da.SelectCommand.Parameters.AddWithValue("@str_noLocalizador", If(str_noLocalizador, ""))
                 dt = New DataTable
 
@@ -93,7 +93,7 @@ Public Class request
                 sql = Nothing
                 int_dnipax = int_dnipax
                 sql = "select id_pax,int_nroReserva,int_cedula from dbo.FV_BlqCupos_RegPaxCupos as CR inner join dbo.Fv_BloqCupos_Reservas as RR on CR.int_nroReserva = RR.id_reserva where CR.int_cedula = @int_dnipax and RR.str_nroLocalizador = @str_noLocalizador and CR.id_status <> 4"
-                da = New SqlDataAdapter(sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+                da = New SqlDataAdapter(sql, _str_Conexion)
                 da.SelectCommand.Parameters.AddWithValue("@int_dnipax", CStr(int_dnipax))
                 da.SelectCommand.Parameters.AddWithValue("@str_noLocalizador", If(str_noLocalizador, ""))
                 dt = New DataTable
@@ -122,7 +122,7 @@ Public Class request
 
             cmd.CommandType = CommandType.StoredProcedure
 
-            cmd.Connection = New SqlConnection("Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+            cmd.Connection = New SqlConnection(_str_Conexion)
             cmd.Parameters.AddWithValue("strRemitente", str_mailFrom)
             cmd.Parameters.AddWithValue("strReceptor", str_mailTo)
             cmd.Parameters.AddWithValue("strReceptorCopy", str_mailToCopy)
@@ -131,6 +131,7 @@ Public Class request
 
             cmd.Connection.Open()
             cmd.ExecuteNonQuery()
+            cmd.Connection.Close()
         Catch ex As Exception
             cmd.Connection.Close()
             Return False
@@ -147,7 +148,7 @@ Public Class request
         Dim ParametroString As Integer = 0
         Dim ParametroDecimal As String = Nothing
         sql = "select * from dbo.Fv_BloqCupos_Parametros"
-        da = New SqlDataAdapter(sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+        da = New SqlDataAdapter(sql, _str_Conexion)
         dt = New DataTable
 
         Try
@@ -177,23 +178,24 @@ Public Class request
 
     Public Function ConsFiltBloqueos() As DataTable
         Dim cmd As New SqlCommand("sp_FV_BloqFiltRegReserva")
-        Dim dt As DataTable = Nothing
+        Dim dt As New DataTable
         Dim dr As SqlDataReader = Nothing
         Try
             cmd.CommandType = CommandType.StoredProcedure
 
-            cmd.Connection = New SqlConnection("Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+            cmd.Connection = New SqlConnection(_str_Conexion)
 
             cmd.Connection.Open()
 
             cmd.ExecuteNonQuery()
             dr = cmd.ExecuteReader()
+            dt.Columns.Add("str_descripcion")
+            dt.Columns.Add("str_vuelo")
+            dt.Columns.Add("str_ruta")
+            dt.Columns.Add("str_hora_salida")
+            dt.Columns.Add("str_hora_llegada")
             While dr.Read
-                dt.Columns.Add(dr.Item("str_descripcion"))
-                dt.Columns.Add(dr.Item("str_vuelo"))
-                dt.Columns.Add(dr.Item("str_ruta"))
-                dt.Columns.Add(dr.Item("str_hora_salida"))
-                dt.Columns.Add(dr.Item("str_hora_llegada"))
+                dt.Rows.Add(dr.Item("str_descripcion"), dr.Item("str_vuelo"), dr.Item("str_ruta"), dr.Item("str_hora_salida"), dr.Item("str_hora_llegada"))
             End While
             dr.Close()
             cmd.Connection.Close()
@@ -216,7 +218,7 @@ Public Class request
         int_countPax = 0
         int_Cupos = 0
         sql = "select count(id_pax) as paxcount,cl.int_cupos from dbo.FV_BlqCupos_RegPaxCupos as cp inner join dbo.Fv_BloqCupos_CuposxLocalizador as cl on cp.str_localizador = cl.str_localizador where cp.str_localizador = @strLocalizador and cp.id_status <> 4 group by int_cupos"
-        da = New SqlDataAdapter(sql, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>")
+        da = New SqlDataAdapter(sql, _str_Conexion)
         da.SelectCommand.Parameters.AddWithValue("@strLocalizador", If(strLocalizador, ""))
         dt = New DataTable
         Try

@@ -86,7 +86,7 @@ Public Class reserva_cupos
     Sub ListarLineasAereas()
         Dim strQuery As String = Nothing
         strQuery = "select * from dbo.Fv_BlqCupos_Aerolineas"
-        Dim adaptador As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim adaptador As New SqlDataAdapter(strQuery, _str_Conexion)
         Dim tablaResult As New DataTable
 
         Try
@@ -109,7 +109,9 @@ Public Class reserva_cupos
             End If
 
         Catch ex As Exception
-            MsgBox(ex.ToString)
+            dv_regOkID.Visible = False
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Hubo un error. Contacte al administrador del sistema."
         End Try
 
     End Sub
@@ -117,7 +119,7 @@ Public Class reserva_cupos
     Sub ListarRutas()
         Dim strQuery As String = Nothing
         strQuery = "select DISTINCT str_ruta from dbo.Fv_BlqCupos_Rutas where bit_activo = 1 order by str_ruta asc "
-        Dim adaptador As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim adaptador As New SqlDataAdapter(strQuery, _str_Conexion)
         Dim tablaResult As New DataTable
 
         Try
@@ -140,7 +142,9 @@ Public Class reserva_cupos
             End If
 
         Catch ex As Exception
-            MsgBox(ex.ToString)
+            dv_regOkID.Visible = False
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Hubo un error. Contacte al administrador del sistema."
         End Try
     End Sub
 
@@ -150,7 +154,7 @@ Public Class reserva_cupos
         Dim strTxtNroReserva As String = "N° Reserva #"
 
         strQuery = "select top(1) id_reserva from dbo.Fv_BloqCupos_Reservas order by id_reserva desc"
-        Dim adaptador As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim adaptador As New SqlDataAdapter(strQuery, _str_Conexion)
         Dim tablaResult As New DataTable
 
 
@@ -230,8 +234,15 @@ Public Class reserva_cupos
                     txtCodFact = CType(grvCupoPaxID.Rows(rowIndex).Cells(6).FindControl("txtCodFactuID"), TextBox)
                     strValid = 0
 
+                    If Not IsNumeric(txtDniPaxID.Text) Then
+                        dv_regOkID.Visible = False
+                        dv_errorID.Visible = True
+                        lbl_errorID.Text = "Debe llenar el DNI del pasajero. Fila: " & i
+                        Exit Sub
+                    End If
+
                     'Validacion por si el pax es comaneje no puede viajar junto en la misma fecha de reserva
-                    strValid = objRequest.RegistroValidacion(0, Nothing, txtDniPaxID.Text, txt_fecRsvID.Text, 3)
+                    strValid = objRequest.RegistroValidacion(0, txt_localizadorID.Text, txtDniPaxID.Text, txt_fecRsvID.Text, 3)
                     If strValid = -1 Then
                         dv_regOkID.Visible = False
                         dv_errorID.Visible = True
@@ -339,7 +350,7 @@ Public Class reserva_cupos
                 ViewState("CurrentTable") = dt
                 grvCupoPaxID.DataSource = dt
                 grvCupoPaxID.DataBind()
-                For i As Integer = 0 To grvCupoPaxID.Rows.Count - 1 - 1
+                For i As Integer = 0 To grvCupoPaxID.Rows.Count - 1
                     grvCupoPaxID.Rows(i).Cells(0).Text = Convert.ToString(i + 1)
                 Next
                 SetPreviousData()
@@ -376,7 +387,7 @@ Public Class reserva_cupos
             Exit Sub
         End If
 
-        If txt_fecRsvID.Text = "" Or txt_fecRsvID.Text = Nothing Then
+        If txt_fecRsvID.Text = "" Or txt_fecRsvID.Text = Nothing Or Not IsDate(txt_fecRsvID.Text) Then
 
             dv_regOkID.Visible = False
             dv_errorID.Visible = True
@@ -400,7 +411,7 @@ Public Class reserva_cupos
             Exit Sub
         End If
 
-        If lstLaID.SelectedValue = "0" Then
+        If lstLaID.SelectedValue = "0" Or lstLaID.SelectedIndex = 0 Then
 
             dv_regOkID.Visible = False
             dv_errorID.Visible = True
@@ -432,7 +443,7 @@ Public Class reserva_cupos
             Exit Sub
         End If
 
-        If inpCuposID.Value = "" Or inpCuposID.Value = 0 Or inpCuposID.Value = Nothing Then
+        If inpCuposID.Value = "" OrElse inpCuposID.Value = 0 OrElse inpCuposID.Value = Nothing Then
 
             dv_regOkID.Visible = False
             dv_errorID.Visible = True
@@ -464,9 +475,17 @@ Public Class reserva_cupos
             Exit Sub
         Else
 
-            If GridRows = 1 Then
+            'Cada pasajero de la reserva, no solo el primero
+            If GridRows > 0 Then
                 Dim strValid As String = ""
-                If ValidarPaxReserva(strValid) = -1 Then
+                Dim intValid As Integer = ValidarPaxReserva(strValid)
+                If intValid = -2 Then
+                    dv_regOkID.Visible = False
+                    dv_errorID.Visible = True
+                    lbl_errorID.Text = "Debe llenar el DNI del pasajero. Fila: " & strValid
+                    Exit Sub
+                End If
+                If intValid = -1 Then
                     dv_regOkID.Visible = False
                     dv_errorID.Visible = True
                     lbl_errorID.Text = "El pasajero con el número de cédula: " & strValid & " - Ya existe para el localizador seleccionado."
@@ -504,9 +523,10 @@ Public Class reserva_cupos
                         "dt_fecReserva,id_asesor,str_registro,id_status, str_observaciones, tm_horaSalida, tm_horaLlegada, int_diasRest, dc_tarifa,dc_tarifaTotal)" &
                         " VALUES(@localizador,@nroVuelo,@aerolinea,@ruta,@cuposAsignados," &
                         "@cuposTomados,@fecReg,@fecReserva,@asesor,@registro,'5',@observaciones," &
-                         "@horaSalida,@horaLlegada,7,@tarifa,@tarifaTotal)"
+                         "@horaSalida,@horaLlegada,7,@tarifa,@tarifaTotal)" &
+                        " SELECT SCOPE_IDENTITY()"
 
-            Dim adaptador As New SqlDataAdapter(strConsultaIUD, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+            Dim adaptador As New SqlDataAdapter(strConsultaIUD, _str_Conexion)
             adaptador.SelectCommand.Parameters.AddWithValue("@localizador", txt_localizadorID.Text)
             adaptador.SelectCommand.Parameters.AddWithValue("@nroVuelo", inpNroVueloID.Value)
             adaptador.SelectCommand.Parameters.AddWithValue("@aerolinea", lstLaID.SelectedValue)
@@ -538,7 +558,8 @@ Public Class reserva_cupos
                     Dim drCurrentRow As DataRow = Nothing
                     If dtCurrentTable.Rows.Count > 0 Then
 
-                        intUltimoId = UltmIdReserva()
+                        'El id que genero este INSERT, no el ultimo de la tabla
+                        intUltimoId = tablaResult.Rows(0).Item(0)
 
                         'Validar el id traido de la ultima reserva. si llega con "0" es error
                         If intUltimoId = 0 Then
@@ -582,6 +603,7 @@ Public Class reserva_cupos
                                 End If
 
                                 If objRequest.Alerta_CuposxLocalizador(txt_localizadorID.Text) = "-1" Then
+                                    DeshacerReserva(intUltimoId, intColsAux)
                                     dv_regOkID.Visible = False
                                     dv_errorID.Visible = True
                                     lbl_errorID.Text = "La cantidad de cupos para el localizador estan agotados."
@@ -614,7 +636,7 @@ Public Class reserva_cupos
                                         " SET int_cuposRest = @cuposRest" &
                                         " WHERE str_localizador = @localizador"
 
-                                Dim adaptador1 As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+                                Dim adaptador1 As New SqlDataAdapter(strQuery, _str_Conexion)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@nroReserva", CStr(intUltimoId))
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@apellidos", txtApell.Text)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@nombres", txtNamePax.Text)
@@ -622,7 +644,7 @@ Public Class reserva_cupos
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@telefono", txtTlfno.Text.ToString())
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@registro", strUserAsesor)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@localizador", txt_localizadorID.Text)
-                                adaptador1.SelectCommand.Parameters.AddWithValue("@fecNacimiento", IIf(txtFecNacim.Text = "", "", CStr(expnacim)))
+                                adaptador1.SelectCommand.Parameters.AddWithValue("@fecNacimiento", IIf(txtFecNacim.Text = "", DBNull.Value, CStr(expnacim)))
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@moneda", CStr(intMoneda))
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@codFact", txtCodFact.Text)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@cuposRest", intRestCupos)
@@ -631,6 +653,7 @@ Public Class reserva_cupos
                                 Try
                                     adaptador1.Fill(tablaResult1)
                                 Catch ex As Exception
+                                    DeshacerReserva(intUltimoId, intColsAux)
                                     dv_regOkID.Visible = False
                                     dv_errorID.Visible = True
                                     lbl_errorID.Text = "Hubo un error. Contacte al administrador del sistema."
@@ -700,6 +723,22 @@ Public Class reserva_cupos
 
     End Sub
 
+    ''' <summary>
+    ''' Deshace una reserva que no se pudo completar: borra sus pasajeros y la reserva, y devuelve al
+    ''' localizador los cupos que ya habian tomado (intPaxRegistrados).
+    ''' </summary>
+    Sub DeshacerReserva(intReserva As Integer, intPaxRegistrados As Integer)
+        Dim strQuery As String = "DELETE FROM dbo.FV_BlqCupos_RegPaxCupos WHERE int_nroReserva = @reserva" &
+                                 " DELETE FROM dbo.FV_BlqCupos_RegPaxCupos_BK WHERE int_nroReserva = @reserva" &
+                                 " DELETE FROM dbo.Fv_BloqCupos_Reservas WHERE id_reserva = @reserva" &
+                                 " UPDATE dbo.Fv_BloqCupos_CuposxLocalizador SET int_cuposRest = int_cuposRest + @pax WHERE str_localizador = @localizador"
+        Dim adaptador As New SqlDataAdapter(strQuery, _str_Conexion)
+        adaptador.SelectCommand.Parameters.AddWithValue("@reserva", intReserva)
+        adaptador.SelectCommand.Parameters.AddWithValue("@pax", intPaxRegistrados)
+        adaptador.SelectCommand.Parameters.AddWithValue("@localizador", txt_localizadorID.Text)
+        adaptador.Fill(New DataTable)
+    End Sub
+
     Sub IniciarlizarCampos()
         txt_fecRsvID.Text = Nothing
         txt_localizadorID.Text = Nothing
@@ -712,6 +751,7 @@ Public Class reserva_cupos
 
     End Sub
 
+    'Retorna -1 con la cedula que ya existe en strDni, o -2 con la fila cuya cedula no es un numero
     Function ValidarPaxReserva(ByRef strDni As String) As Integer
 
         Dim rowIndex As Integer = 0
@@ -736,6 +776,11 @@ Public Class reserva_cupos
                     txtTlfno = CType(grvCupoPaxID.Rows(rowIndex).Cells(4).FindControl("txtTlfnoPaxID"), TextBox)
                     txtCodFact = CType(grvCupoPaxID.Rows(rowIndex).Cells(6).FindControl("txtCodFactuID"), TextBox)
 
+
+                    If Not IsNumeric(txtDniPaxID.Text) Then
+                        strDni = i
+                        Return -2
+                    End If
 
                     'Validacion por si el pax es comaneje no puede viajar junto en la misma fecha de reserva
                     intRegistroValidacion = objRequest.RegistroValidacion(0, txt_localizadorID.Text, txtDniPaxID.Text, txt_fecRsvID.Text, 3)
@@ -777,7 +822,7 @@ Public Class reserva_cupos
         strQuery = Nothing
 
         strQuery = "select int_cupos, int_cuposRest from dbo.Fv_BloqCupos_CuposxLocalizador where str_localizador = @localizador"
-        Dim adaptador As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim adaptador As New SqlDataAdapter(strQuery, _str_Conexion)
         adaptador.SelectCommand.Parameters.AddWithValue("@localizador", strVarLocalizador)
         Dim tablaResult As New DataTable
 
@@ -805,7 +850,7 @@ Public Class reserva_cupos
 
         Dim intDiferencia As Integer
 
-        If txt_fecRsvID.Text = "" Then Exit Sub
+        If Not IsDate(txt_fecRsvID.Text) Then Exit Sub
         intDiferencia = DateDiff(DateInterval.Day, DateTime.Today, CDate(txt_fecRsvID.Text))
         intDiferencia = intDiferencia - 5
 
@@ -824,7 +869,7 @@ Public Class reserva_cupos
 
         Dim strQuery As String = Nothing
         strQuery = "select * from dbo.Fv_BloqCupos_AsesorEmision where int_dni = @dni"
-        Dim adaptador As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim adaptador As New SqlDataAdapter(strQuery, _str_Conexion)
         adaptador.SelectCommand.Parameters.AddWithValue("@dni", Session("User_CI").ToString)
         Dim tablaResult As New DataTable
 
@@ -852,7 +897,7 @@ Public Class reserva_cupos
     Sub Consulta_CodFacturacion(strCodigo As String)
         Dim strQuery As String = Nothing
         strQuery = "select top(1) CXC01,CXC02,CXC03,CXC04,CXC06 from SIPRODATA.dbo.CXCA01 where replace(ltrim(replace(CXC01,'0',' ')),' ','0') = @codigo"
-        Dim adaptador As New SqlDataAdapter(strQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim adaptador As New SqlDataAdapter(strQuery, _str_Conexion)
         adaptador.SelectCommand.Parameters.AddWithValue("@codigo", strCodigo)
         Dim tablaResult As New DataTable
 
@@ -877,7 +922,7 @@ Public Class reserva_cupos
             End If
 
         Catch ex As Exception
-
+            dv_infoFactID.Visible = False
         End Try
 
     End Sub

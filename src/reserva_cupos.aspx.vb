@@ -24,7 +24,7 @@ Public Class RegReserva
         Dim sqlQuery As String = Nothing
         sqlQuery = "select DISTINCT str_ruta from dbo.Fv_BlqCupos_Rutas where bit_activo = 1 order by str_ruta asc "
 
-        Dim comSql As New SqlDataAdapter(sqlQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=<password>")
+        Dim comSql As New SqlDataAdapter(sqlQuery, _str_Conexion)
         Dim dtMuestraOrdenes As New DataTable
 
         Try
@@ -48,7 +48,8 @@ Public Class RegReserva
 
             End If
         Catch ex As Exception
-
+            dv_cnsltVaciaID.Visible = True
+            sp_errorConsltID.InnerText = "Hubo un error. Contacte al administrador del sistema."
         End Try
     End Sub
 
@@ -94,21 +95,20 @@ Public Class RegReserva
                         "CL.dt_fecReserva = @fecha AND CR.str_ruta = @ruta AND CR.bit_activo = 1  AND CL.Activo= 1"
         End If
 
-        Dim comSql As New SqlDataAdapter(sqlQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=<password>")
-        If txt_fechaID.Text <> "" Then
-            ' The date goes to SQL Server as text formatted by the current culture, not as a Date,
-            ' and the server converts it when comparing with dt_fecReserva. Text that CDate cannot
-            ' parse throws here, before the Try.
-            comSql.SelectCommand.Parameters.AddWithValue("@fecha", CStr(CDate(txt_fechaID.Text)))
-        End If
-        If lst_rutaID.SelectedValue <> "Seleccione la ruta" Then
-            ' Item text and value are both str_ruta, so passing the text sends the same route name
-            ' as the value.
-            comSql.SelectCommand.Parameters.AddWithValue("@ruta", lst_rutaID.SelectedItem.Text)
-        End If
-        Dim dtMuestraOrdenes As New DataTable
-
+        Dim comSql As New SqlDataAdapter(sqlQuery, _str_Conexion)
         Try
+            If txt_fechaID.Text <> "" Then
+                ' The date goes to SQL Server as a Date, whatever the server's date format. Text
+                ' that CDate cannot parse throws here, inside the Try.
+                comSql.SelectCommand.Parameters.AddWithValue("@fecha", CDate(txt_fechaID.Text))
+            End If
+            If lst_rutaID.SelectedValue <> "Seleccione la ruta" Then
+                ' Item text and value are both str_ruta, so passing the text sends the same route name
+                ' as the value.
+                comSql.SelectCommand.Parameters.AddWithValue("@ruta", lst_rutaID.SelectedItem.Text)
+            End If
+            Dim dtMuestraOrdenes As New DataTable
+
             comSql.Fill(dtMuestraOrdenes)
             If dtMuestraOrdenes.Rows.Count > 0 Then
 
@@ -127,10 +127,10 @@ Public Class RegReserva
                 If intFilas > 0 Then
                     For i = 0 To intFilas - 1
 
-                        ' Columns are hidden with CSS visibility rather than Visible = False, so
-                        ' the cells still render and keep their Text on postback; RowCommand reads
-                        ' cells 12 and 13 from these hidden columns. Only users outside the listed
-                        ' User_CI values also lose column 7.
+                        ' Columns are hidden with CSS visibility, so the cells still render and keep
+                        ' their Text on postback; RowCommand reads cells 12 and 13 from these hidden
+                        ' columns. Users outside the listed User_CI values don't get column 7 (the
+                        ' locator) rendered at all; its cells keep their Text in view state.
                         If Session("User_CI").ToString = "10000001" Or _
                             Session("User_CI").ToString = "10000002" Or _
                             Session("User_CI").ToString = "10000003" Or _
@@ -149,8 +149,8 @@ Public Class RegReserva
                             grvLstConsultaID.Rows(i).Cells(11).Attributes.CssStyle.Add("visibility", "hidden")
                             grvLstConsultaID.Rows(i).Cells(12).Attributes.CssStyle.Add("visibility", "hidden")
                             grvLstConsultaID.Rows(i).Cells(13).Attributes.CssStyle.Add("visibility", "hidden")
-                            grvLstConsultaID.Rows(i).Cells(7).Attributes.CssStyle.Add("visibility", "hidden")
-                            grvLstConsultaID.HeaderRow.Cells(7).Attributes.CssStyle.Add("visibility", "hidden")
+                            grvLstConsultaID.Rows(i).Cells(7).Visible = False
+                            grvLstConsultaID.HeaderRow.Cells(7).Visible = False
                         End If
                     Next
                 End If
@@ -204,8 +204,9 @@ Public Class RegReserva
 
 
             ' These keys are the contract with the page that reads this query string. Renaming one
-            ' breaks that page.
-            params = params & "fc=" & str_fecha & "&la=" & str_la & "&vl=" & str_vuelo & "&rt=" & str_ruta & "&hs=" & str_HrSalida & "&hl=" & str_HrLlegada & "&cp=" & str_ld & "&lc=" & total_ftu & "&nla=" & int_nla & "&nr=" & str_rt & "&tf=" & dt_fecReserva & "&mn=" & int_moneda
+            ' breaks that page. Each value is URL-encoded, and an empty cell goes as an empty value.
+            Dim q = Function(celda As String) Server.UrlEncode(If(celda = "&nbsp;", "", celda))
+            params = params & "fc=" & q(str_fecha) & "&la=" & q(str_la) & "&vl=" & q(str_vuelo) & "&rt=" & q(str_ruta) & "&hs=" & q(str_HrSalida) & "&hl=" & q(str_HrLlegada) & "&cp=" & q(str_ld) & "&lc=" & q(total_ftu) & "&nla=" & q(int_nla) & "&nr=" & q(str_rt) & "&tf=" & q(dt_fecReserva) & "&mn=" & q(int_moneda)
 
 
             ' Redirect ends the current response, so nothing after it runs.
@@ -233,7 +234,8 @@ Public Class RegReserva
 
     Private Sub txt_fechaID_TextChanged(sender As Object, e As EventArgs) Handles txt_fechaID.TextChanged
 
-        If txt_fechaID.Text = "" Or txt_fechaID.Text = Nothing Then
+        ' Text that is not a date neither warns nor narrows the routes; the search reports it.
+        If txt_fechaID.Text = "" Or txt_fechaID.Text = Nothing Or Not IsDate(txt_fechaID.Text) Then
 
 
         Else
@@ -253,7 +255,7 @@ Public Class RegReserva
                 dv_infoDiasRsvID.Visible = False
             End If
         End If
-        If txt_fechaID.Text = "" Or txt_fechaID.Text = Nothing Then
+        If txt_fechaID.Text = "" Or txt_fechaID.Text = Nothing Or Not IsDate(txt_fechaID.Text) Then
 
 
         Else
@@ -264,8 +266,8 @@ Public Class RegReserva
                 "INNER JOIN dbo.Fv_BlqCupos_Rutas AS CR ON CL.id_ruta = CR.id_ruta " & _
                 "WHERE CL.dt_fecReserva = @fecha ORDER BY CR.str_ruta ASC"
 
-            Dim comSql As New SqlDataAdapter(sqlQuery, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=app_user;Password=<password>")
-            comSql.SelectCommand.Parameters.AddWithValue("@fecha", CStr(CDate(txt_fechaID.Text)))
+            Dim comSql As New SqlDataAdapter(sqlQuery, _str_Conexion)
+            comSql.SelectCommand.Parameters.AddWithValue("@fecha", CDate(txt_fechaID.Text))
             Dim dtMuestraOrdenes As New DataTable
 
             Try
@@ -286,11 +288,13 @@ Public Class RegReserva
 
                 Else
                     dtMuestraOrdenes = Nothing
+                    lst_rutaID.Items.Clear()
                     lst_rutaID.Items.Insert(0, "No hay datos")
 
                 End If
             Catch ex As Exception
-
+                dv_cnsltVaciaID.Visible = True
+                sp_errorConsltID.InnerText = "Hubo un error. Contacte al administrador del sistema."
             End Try
 
         End If

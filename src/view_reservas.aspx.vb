@@ -62,7 +62,7 @@ Public Class view_reservas
                 sSQL = "SELECT CR.id_reserva,CR.str_nroLocalizador, CR.str_nroVuelo,CA.str_descripcion,CR.str_ruta,CR.int_cuposAsignados,CR.int_cuposTomados,CL.int_cuposRest,CASE CL.int_cuposRest WHEN 0 THEN CR.int_cuposAsignados ELSE (CL.int_cupos - CL.int_cuposRest) END AS intCuposTotalRsv, CR.dt_fecReg,MU.str_nombre,CS.str_estatus,CR.dt_fecReserva, CR.int_diasRest,CASE CL.int_moneda WHEN 1 THEN 'Bs.F' WHEN 2 THEN 'USD' ELSE 'Sin Valor' END AS str_moneda, CR.str_observaciones,CL.int_moneda FROM dbo.Fv_BloqCupos_Reservas AS CR INNER JOIN Maestro_Seguridad.dbo.Maestro_Usuarios AS MU ON CR.id_asesor = MU.int_cedula INNER JOIN dbo.FV_BlqCupos_status AS CS ON CR.id_status = CS.id_status INNER JOIN dbo.Fv_BlqCupos_Aerolineas AS CA ON CR.str_aerolinea = CA.id_la INNER JOIN dbo.Fv_BloqCupos_CuposxLocalizador AS CL ON CR.str_nroLocalizador = CL.str_localizador  WHERE MU.int_cedula = @ci AND CR.id_status <> 6 " & strMoneda
             End If
 
-            Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+            Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
             da.SelectCommand.Parameters.AddWithValue("@ci", Session("User_CI").ToString)
             Dim dt As New DataTable()
 
@@ -87,7 +87,9 @@ Public Class view_reservas
                             If Session("User_CI").ToString = "10000001" Or Session("User_CI").ToString = "10000002" Or Session("User_CI").ToString = "10000003" Or Session("User_CI").ToString = "10000004" Or Session("User_CI").ToString = "10000011" Or Session("User_CI").ToString = "10000008" Or Session("User_CI").ToString = "10000009" Or Session("User_CI").ToString = "10000010" Then
 
                             Else
-                                grvReservasID.Rows(i).Cells(1).Attributes.CssStyle.Add("visibility", "hidden")
+                                ' Not rendered at all; the cell keeps its text in view state for editReg.
+                                grvReservasID.Rows(i).Cells(1).Visible = False
+                                grvReservasID.HeaderRow.Cells(1).Visible = False
                             End If
 
                             grvReservasID.Rows(i).Cells(13).Attributes.CssStyle.Add("visibility", "hidden")
@@ -101,7 +103,9 @@ Public Class view_reservas
                     grvReservasID.DataBind()
                 End If
             Catch ex As Exception
-                grvReservasID = Nothing
+                dv_regOkID.Visible = False
+                dv_errorID.Visible = True
+                lbl_errorID.Text = "Hubo un error en la consulta. Contacte al administrador del sistema."
             End Try
         End If
 
@@ -144,7 +148,7 @@ Public Class view_reservas
             IIf(lstReportesID.SelectedValue = 1, " and CP.id_status = 3 order by CR.dt_fecReserva desc", " order by CR.dt_fecReserva desc")
         End If
 
-        Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
         da.SelectCommand.Parameters.AddWithValue("@ci", Session("User_CI").ToString)
         Dim dt As New DataTable()
 
@@ -222,7 +226,7 @@ Public Class view_reservas
 
         sSQL = "select cr.*, cl.int_cuposRest FROM dbo.Fv_BloqCupos_Reservas as cr inner join dbo.Fv_BloqCupos_CuposxLocalizador as cl on cr.str_nroLocalizador = cl.str_localizador where cr.id_reserva = @reserva"
 
-        Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
         da.SelectCommand.Parameters.AddWithValue("@reserva", int_reserva)
         Dim dt As New DataTable()
 
@@ -267,7 +271,7 @@ Public Class view_reservas
             " INNER JOIN dbo.Fv_BloqCupos_Reservas AS CR ON CR.id_reserva = CP.int_nroReserva" &
             " WHERE CP.int_nroReserva = " & intReserva & " ORDER by id_pax desc"
 
-        Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
         Dim dt As New DataTable()
 
 
@@ -303,6 +307,9 @@ Public Class view_reservas
             End If
 
         Catch ex As Exception
+            dv_regOkID.Visible = False
+            dv_errorID.Visible = True
+            lbl_errorID.Text = "Hubo un error en la consulta. Contacte al administrador del sistema."
         End Try
 
     End Sub
@@ -335,7 +342,7 @@ Public Class view_reservas
                     sSQL = "select id_status, str_estatus from dbo.FV_BlqCupos_status where id_status in (1,2,4)"
                 End If
 
-                Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+                Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
                 Dim dt As New DataTable()
 
                 Try
@@ -389,14 +396,16 @@ Public Class view_reservas
 
                     End If
                 Catch ex As Exception
-
+                    dv_regOkID.Visible = False
+                    dv_errorID.Visible = True
+                    lbl_errorID.Text = "Hubo un error en la consulta. Contacte al administrador del sistema."
                 End Try
             End If
         End If
     End Sub
     Public Function GetCategoryNames() As DataSet
 
-        Dim da As New SqlDataAdapter("select id_status,str_estatus from dbo.FV_BlqCupos_status where int_tipo <> 2", "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim da As New SqlDataAdapter("select id_status,str_estatus from dbo.FV_BlqCupos_status where int_tipo <> 2", _str_Conexion)
 
 
         Dim ds As DataSet = New DataSet()
@@ -431,7 +440,7 @@ Public Class view_reservas
             'Cambiar status del cupo en la validación del registro
             sSQL = "UPDATE dbo.FV_BlqCupos_RegPaxCupos SET id_status = @status" & " WHERE id_pax = " & intNroReserva & " UPDATE dbo.FV_BlqCupos_RegPaxCupos_BK SET id_status = @status" & " WHERE id_pax = " & intNroReserva
 
-            Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+            Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
             da.SelectCommand.Parameters.AddWithValue("@status", Drp.SelectedValue.ToString)
             Dim dt As New DataTable()
 
@@ -449,7 +458,7 @@ Public Class view_reservas
 
                     strQuery_Rsrv = "UPDATE dbo.Fv_BloqCupos_Reservas SET int_cuposTomados = '" & int_cuposRsrv & "' WHERE id_reserva = " & intReserva & " UPDATE dbo.Fv_BloqCupos_CuposxLocalizador SET int_cuposRest = " & int_cuposRest & " WHERE str_localizador = @localizador"
 
-                    Dim da_rsrva As New SqlDataAdapter(strQuery_Rsrv, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+                    Dim da_rsrva As New SqlDataAdapter(strQuery_Rsrv, _str_Conexion)
                     da_rsrva.SelectCommand.Parameters.AddWithValue("@localizador", sp_localizadorID.InnerText)
                     Dim dt_rsrv As New DataTable()
 
@@ -737,7 +746,7 @@ Public Class view_reservas
                         Return
                     End If
 
-                    If txtDni.Text = "" Or txtDni.Text = Nothing Then
+                    If txtDni.Text = "" Or txtDni.Text = Nothing Or Not IsNumeric(txtDni.Text) Then
                         dv_regOkID.Visible = False
                         dv_errorID.Visible = True
                         lbl_errorID.Text = "Debe llenar el DNI del pasajero. Fila: " & i
@@ -751,7 +760,7 @@ Public Class view_reservas
                         Return
                     End If
 
-                    If objRequest.RegistroValidacion(Nothing, Nothing, CInt(txtDni.Text), CDate(sp_fecrsrvaID.InnerText.ToString), 3) = -1 Then
+                    If objRequest.RegistroValidacion(Nothing, sp_localizadorID.InnerText, CInt(txtDni.Text), CDate(sp_fecrsrvaID.InnerText.ToString), 3) = -1 Then
                         dv_regOkID.Visible = False
                         dv_errorID.Visible = True
                         lbl_errorID.Text = "La cédula ya se encuentra registrada en otra reserva para la misma fecha. Fila: " & i
@@ -764,16 +773,16 @@ Public Class view_reservas
                     Dim sSQL As String = Nothing
 
                     sSQL = "INSERT INTO dbo.FV_BlqCupos_RegPaxCupos(int_nroReserva,str_apellidos,str_nombres,int_cedula,int_telefono,id_status,dt_fecRegistro,str_registro) VALUES(" & "'" & CInt(lbl_intReservaID.InnerText) & "',@apellidos,@nombres,@cedula,@telefono,'1',@fecRegistro,@registro)" _
-                    & "  update dbo.Fv_BloqCupos_Reservas set int_cuposTomados = " & CInt(sp_cupoRsrvdoID.InnerText) + 1 & " where id_reserva = " & CInt(lbl_intReservaID.InnerText)
+                    & "  update dbo.Fv_BloqCupos_Reservas set int_cuposTomados = " & CInt(sp_cuposTomdsRsrvID.InnerText) + i & " where id_reserva = " & CInt(lbl_intReservaID.InnerText)
 
                     'Insertar pasajeros con estatus Reservado
-                    Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+                    Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
                     da.SelectCommand.Parameters.AddWithValue("@apellidos", txtSurname.Text)
                     da.SelectCommand.Parameters.AddWithValue("@nombres", txtName.Text)
                     da.SelectCommand.Parameters.AddWithValue("@cedula", txtDni.Text)
                     da.SelectCommand.Parameters.AddWithValue("@telefono", txtTlfno.Text)
                     da.SelectCommand.Parameters.AddWithValue("@fecRegistro", Today.Date)
-                    da.SelectCommand.Parameters.AddWithValue("@registro", Session("user_nombre").ToString)
+                    da.SelectCommand.Parameters.AddWithValue("@registro", Session("User_CI").ToString)
                     Dim dt As New DataTable()
 
                     'Actualizar cupos tomados
@@ -828,7 +837,7 @@ Public Class view_reservas
                 grvAdPaxID.DataSource = dtCurrentTable
                 grvAdPaxID.DataBind()
 
-                For i As Integer = 0 To grvAdPaxID.Rows.Count - 1 - 1
+                For i As Integer = 0 To grvAdPaxID.Rows.Count - 1
                     grvAdPaxID.Rows(i).Cells(0).Text = Convert.ToString(i + 1)
                 Next
                 SetPreviousData()
@@ -844,7 +853,7 @@ Public Class view_reservas
         Dim sSQL As String = Nothing
         sSQL = "select * from dbo.Fv_BloqCupos_AsesorEmision where int_dni = @ci"
 
-        Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
         da.SelectCommand.Parameters.AddWithValue("@ci", Session("User_CI").ToString)
         Dim dt As New DataTable()
 
@@ -907,7 +916,7 @@ Public Class view_reservas
 
             End If
 
-            Dim da As New SqlDataAdapter(strQuery_Pax, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+            Dim da As New SqlDataAdapter(strQuery_Pax, _str_Conexion)
             da.SelectCommand.Parameters.AddWithValue("@nombres", txt_Nombres.Text)
             da.SelectCommand.Parameters.AddWithValue("@apellidos", txt_Apellidos.Text)
             da.SelectCommand.Parameters.AddWithValue("@cedula", txt_Cedula.Text)
@@ -987,7 +996,7 @@ Public Class view_reservas
         " update dbo.FV_BlqCupos_RegPaxCupos_BK Set Localizador_Kiu = @kiu where int_nroReserva = @reserva "
 
 
-        Dim da As New SqlDataAdapter(sSQL, "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<usuario>;Password=<contraseña>")
+        Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
         da.SelectCommand.Parameters.AddWithValue("@kiu", inpLocalKiuID.Value)
         da.SelectCommand.Parameters.AddWithValue("@reserva", lbl_intReservaID.InnerText)
         Dim dt As New DataTable()

@@ -16,7 +16,7 @@ Public Class view_resrvsxpax
         Dim sSQL As String = Nothing
         Dim ad As SqlDataAdapter
         Dim dt As DataTable
-        Dim cnn As String = "Data Source=dbserver.example;Initial Catalog=Desarrollo_FuerzadeVenta;User ID=<db_user>;Password=<db_password>"
+        Dim cnn As String = _str_Conexion
         sSQL = "SELECT * FROM dbo.FV_BlqCupos_RegPaxCupos"
         ad = New SqlDataAdapter(sSQL, cnn)
         dt = New DataTable
@@ -31,9 +31,11 @@ Public Class view_resrvsxpax
             Else
                 dt = Nothing
                 grvPaxCupoID.EmptyDataText = "No hay Registros"
+                grvPaxCupoID.DataBind()
             End If
         Catch ex As Exception
-            MsgBox(ex.ToString)
+            grvPaxCupoID.EmptyDataText = "Error en la consulta"
+            grvPaxCupoID.DataBind()
         End Try
 
     End Sub

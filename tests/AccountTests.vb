@@ -32,6 +32,7 @@ Public Class AccountTests
     <InlineData("12345678", "uno", "dos", "Las claves deben ser las mismas.")>
     <InlineData("10000001", "x", "x", "El usuario ya esta registrado en el sistema.")>
     <InlineData("99999999", "x", "x", "El usuario no esta registrado en Velridex.")>
+    <InlineData("12.345.678", "x", "x", "El usuario no esta registrado en Velridex.")>
     Public Sub RegistrationRefusals(cedula As String, clave As String, clave2 As String, message As String)
         Dim web As New WebSession()
         web.Get("/Registro.aspx")

@@ -22,13 +22,15 @@ Public Class AttachmentTests
         Dim web As New WebSession()
         web.LogIn("10000001", "clave1")
         Dim pax = OpenPassenger(web)
-        Attach(web, "pago.txt", "Transferencia 123" & vbLf)
+        Attach(web, "pago 1&2.txt", "Transferencia 123" & vbLf)
         Assert.Equal("Archivo adjuntado correctamente.", web.TextOf("lbl_RegOkID"))
 
         web.Get("/BloqueoCupos/archivos.aspx")
         web.PostBack("btn_consultaID", New Dictionary(Of String, String) From {{"inp_idPaxID", pax}})
-        Assert.Contains("<td>pago.txt</td>", web.Html)
-        web.PostBack("Grdvw_archID", New Dictionary(Of String, String) From {{"__EVENTARGUMENT", "cn_getfileID$0"}})
+        Assert.Contains("<td>pago 1&amp;2.txt</td>", web.Html)
+        web.PostBack("Grdvw_archID", New Dictionary(Of String, String) From {{"__EVENTARGUMENT", "cn_getfileID$0"}, {"inp_idPaxID", "12<34>"}})
+        Assert.Equal("El directorio : 12<34>no existe.", web.TextOf("lbl_errordirectoryID"))
+        web.PostBack("Grdvw_archID", New Dictionary(Of String, String) From {{"__EVENTARGUMENT", "cn_getfileID$0"}, {"inp_idPaxID", pax}})
         Assert.Equal("Transferencia 123" & vbLf, Text.Encoding.UTF8.GetString(web.Body))
     End Sub
 

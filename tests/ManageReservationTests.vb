@@ -38,6 +38,7 @@ Public Class ManageReservationTests
 
         Dim own = List(adviser, "1", "0")
         Assert.True(own.Contains(us) And Not own.Contains(bs))
+        Assert.DoesNotContain(CStr(Db.Scalar("select str_nrolocalizador from dbo.fv_bloqcupos_reservas where id_reserva = $1", CInt(us))), adviser.Html)
         Dim ownPax = List(adviser, "2", "0")
         Assert.True(ownPax.Contains(paxUs) And Not ownPax.Contains(paxBs))
     End Sub
@@ -95,10 +96,15 @@ Public Class ManageReservationTests
         Assert.Equal("La cantidad de pasajeros no puede ser mayor a la cantidad de cupos asigandos.", web.TextOf("lbl_errorID"))
 
         web.PostBack("grvAdPaxID", WebSession.Fields("__EVENTARGUMENT", "Delete$1"))
-        web.PostBack("", WebSession.Fields("grvAdPaxID$ctl03$btnSaveID", "Guardar pasajeros"))
+        web.PostBack("", WebSession.Fields("grvAdPaxID$ctl02$txtDniPaxID", "V-" & nuevo, "grvAdPaxID$ctl03$btnSaveID", "Guardar pasajeros"))
+        Assert.Equal("Debe llenar el DNI del pasajero. Fila: 1", web.TextOf("lbl_errorID"))
+        web.PostBack("", WebSession.Fields("grvAdPaxID$ctl02$txtDniPaxID", nuevo, "grvAdPaxID$ctl03$btnSaveID", "Guardar pasajeros"))
         Assert.Equal("Los cupos fueron agregados correctamente.", web.TextOf("lbl_RegOkID"))
         Assert.Equal("Ana", CStr(Db.Scalar("select str_nombres from dbo.fv_blqcupos_regpaxcupos where int_nroreserva = $1 and int_cedula = $2", id, CInt(nuevo))))
         Assert.Contains(">" & nuevo & "<", web.Html)
+        Assert.Equal(2, CInt(Db.Scalar("select int_cupostomados from dbo.fv_bloqcupos_reservas where id_reserva = $1", id)))
+        ' The adviser's cédula goes with the new passenger, so the passenger list shows it.
+        Assert.Contains(nuevo, List(web, "2", "0"))
     End Sub
 
     <Fact>

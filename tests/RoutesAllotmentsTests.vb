@@ -47,13 +47,17 @@ Public Class RoutesAllotmentsTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub FailedRouteInsertReopensTheFormTabWithItsMessage()
+    <Theory>
+    <InlineData("08:00 de la mañana", "2", "Contacte al administrador del sistema.")>
+    <InlineData("08:00", "Seleccione la aerolinea", "Debe seleccionar una línea aérea.")>
+    Public Sub FailedRouteInsertReopensTheFormTabWithItsMessage(salida As String, aerolinea As String, message As String)
         Dim ruta = Unique("QA ")
         Dim web = Page("/BloqueoCupos/confg_ruta.aspx")
         ' str_hora_salida holds at most 10 characters, so the INSERT fails.
-        web.PostBack("btn_regRutaID", RouteForm(ruta, "08:00 de la mañana"))
-        Assert.Equal("Contacte al administrador del sistema.", web.TextOf("lbl_errorID"))
+        Dim form = RouteForm(ruta, salida)
+        form("lst_laID") = aerolinea
+        web.PostBack("btn_regRutaID", form)
+        Assert.Equal(message, web.TextOf("lbl_errorID"))
         Assert.Contains("id=""settings"" class=""tab-pane active""", web.Html)
         Assert.Contains("id=""activity"" class=""tab-pane""", web.Html)
         Assert.Equal(ruta, web.ValueOf("inpRtSiglaID"))
@@ -83,16 +87,37 @@ Public Class RoutesAllotmentsTests
     End Sub
 
     ''' <summary>Route 66 (currency 1, fare 85) with IVA 10, tax 5, commission 10 % and the given fee.</summary>
-    Private Shared Function Allotment(loc As String, cupos As String, fee As String) As WebSession
+    Private Shared Function Allotment(loc As String, cupos As String, fee As String, Optional field As String = Nothing, Optional value As String = Nothing) As WebSession
         Dim web = Page("/BloqueoCupos/RsvConfig.aspx")
         web.PostBack("lst_rutaID", WebSession.Fields("lst_rutaID", "66"))
         Dim form = WebSession.Fields("inpLocalizadorID", loc, "inp_cuposID", cupos, "lst_laID", "2", "inp_vueloID", "VS205",
                      "txt_fechaID", Date.Today.AddDays(300).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture),
                      "txt_ivaTKtID", "10", "txt_taxTktID", "5", "txt_porcCmsnID", "10", "txt_servFeeID", fee)
         If fee <> "" Then web.PostBack("txt_servFeeID", form)
+        If field = "lst_rutaID" Then web.PostBack("lst_rutaID", WebSession.Fields(field, value))
+        If field IsNot Nothing Then form(field) = value
         web.PostBack("btn_RegGuardarID", form)
         Return web
     End Function
+
+    <Fact>
+    Public Sub ServiceFeeBeforeTheOtherFiguresAndARouteChangedAfterItGiveTheSavedTotal()
+        Dim web = Page("/BloqueoCupos/RsvConfig.aspx")
+        web.PostBack("lst_rutaID", WebSession.Fields("lst_rutaID", "66"))
+        web.PostBack("txt_servFeeID", WebSession.Fields("txt_servFeeID", "50"))
+        Assert.Equal("141.00", web.TextOf("lblClnt_TotalFactID"))
+
+        Dim loc = Unique("QA")
+        Dim ruta = CInt(Db.Scalar("insert into dbo.fv_blqcupos_rutas (str_ruta, str_hora_salida, str_hora_llegada, bit_activo, int_la, int_moneda, dc_tarifa) values ('QA CCS', '07:00', '08:00', true, 2, 1, 100.00) returning id_ruta"))
+        Try
+            ' Fare 100 with IVA 10, tax 5, commission 10 % and fee 50 invoices 184.18 (fare 85 gave 167.20).
+            Assert.Equal("El registro fue guardado.", Allotment(loc, "7", "50", "lst_rutaID", CStr(ruta)).TextOf("lbl_RegOkID"))
+            Assert.Equal("184.18", CStr(Db.Scalar("select total_ftu from dbo.fv_bloqcupos_cuposxlocalizador where str_localizador = $1", loc)))
+        Finally
+            Db.Rows("delete from dbo.fv_bloqcupos_cuposxlocalizador where str_localizador = $1", loc)
+            Db.Rows("delete from dbo.fv_blqcupos_rutas where id_ruta = $1", ruta)
+        End Try
+    End Sub
 
     <Fact>
     Public Sub ServiceFeeGivesTheInvoiceFigures()
@@ -127,11 +152,15 @@ Public Class RoutesAllotmentsTests
     <InlineData("new", "0", "50", "Debe llenar el localizador.")>
     <InlineData("QVA101", "7", "50", "El localizador ya tiene cupos registrados.")>
     <InlineData("new", "7", "", "El monto de la Factura del Cliente, no puede quedar en 0.00")>
-    Public Sub SaveRefusals(loc As String, cupos As String, fee As String, message As String)
+    <InlineData("new", "", "50", "Debe llenar el localizador.")>
+    <InlineData("new", "7", "50", "Debe seleccionar una línea aérea.", "lst_laID", "Seleccione la aerolinea")>
+    <InlineData("new", "7", "50", "Debe seleccionar una ruta.", "lst_rutaID", "Seleccione la ruta")>
+    <InlineData("new", "7", "50", "Debe elegir una fecha de reserva.", "txt_fechaID", "")>
+    Public Sub SaveRefusals(loc As String, cupos As String, fee As String, message As String, Optional field As String = Nothing, Optional value As String = Nothing)
         If loc = "new" Then loc = Unique("QA")
         Const count = "select count(*) from dbo.fv_bloqcupos_cuposxlocalizador where str_localizador = $1"
         Dim before = CLng(Db.Scalar(count, loc))
-        Dim web = Allotment(loc, cupos, fee)
+        Dim web = Allotment(loc, cupos, fee, field, value)
         Assert.Equal(message, web.TextOf("lbl_errorID"))
         Assert.Null(web.TextOf("lbl_RegOkID"))
         Assert.Equal(before, CLng(Db.Scalar(count, loc)))

@@ -87,3 +87,7 @@ CREATE CAST (text AS numeric) WITH FUNCTION public.tsql_to_numeric(text) AS ASSI
 CREATE CAST (text AS boolean) WITH FUNCTION public.tsql_to_boolean(text) AS ASSIGNMENT;
 CREATE CAST (text AS date) WITH FUNCTION public.tsql_to_date(text) AS ASSIGNMENT;
 CREATE CAST (text AS timestamp) WITH FUNCTION public.tsql_to_timestamp(text) AS ASSIGNMENT;
+
+-- SCOPE_IDENTITY(): the identity value that the session's last INSERT generated.
+CREATE OR REPLACE FUNCTION public.scope_identity() RETURNS numeric
+    LANGUAGE sql VOLATILE AS $$ SELECT lastval()::numeric $$;
