@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../reserva_cupos.aspx.vb" Inherits="app_FuerzaVenta.RegReserva" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="RegReserva.aspx.vb" Inherits="app_FuerzaVenta.RegReserva" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <%@ Register Src="~/ctr_sidebar_rigthID.ascx" TagPrefix="uc" TagName="sidebarRigth" %>

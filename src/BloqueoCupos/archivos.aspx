@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../archivos.aspx.vb" Inherits="app_FuerzaVenta.archivos" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="archivos.aspx.vb" Inherits="app_FuerzaVenta.archivos" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <!DOCTYPE html>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../bloq_reportes.aspx.vb" Inherits="app_FuerzaVenta.bloq_reportes" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="bloq_reportes.aspx.vb" Inherits="app_FuerzaVenta.bloq_reportes" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <%@ Register Src="~/ctr_footerID.ascx" TagPrefix="uc" TagName="footer" %>

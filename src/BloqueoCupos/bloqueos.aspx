@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../bloqueos.aspx.vb" Inherits="app_FuerzaVenta.bloqueos" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="bloqueos.aspx.vb" Inherits="app_FuerzaVenta.bloqueos" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <!DOCTYPE html>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../confg_ruta.aspx.vb" Inherits="app_FuerzaVenta.confg_ruta" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="confg_ruta.aspx.vb" Inherits="app_FuerzaVenta.confg_ruta" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <!DOCTYPE html>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../consulta_cupos.aspx.vb" Inherits="app_FuerzaVenta.consulta_cupos" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="consulta_cupos.aspx.vb" Inherits="app_FuerzaVenta.consulta_cupos" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <!DOCTYPE html>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../reserva_cupos.2.aspx.vb" Inherits="app_FuerzaVenta.reserva_cupos" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="reserva_cupos.aspx.vb" Inherits="app_FuerzaVenta.reserva_cupos" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <%@ Register Src="~/ctr_sidebar_rigthID.ascx" TagPrefix="uc" TagName="sidebarRigth" %>

@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../test_form.aspx.vb" Inherits="app_FuerzaVenta.test_form" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="test_form.aspx.vb" Inherits="app_FuerzaVenta.test_form" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <!DOCTYPE html>

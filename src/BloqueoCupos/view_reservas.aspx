@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../view_reservas.aspx.vb" Inherits="app_FuerzaVenta.view_reservas" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="view_reservas.aspx.vb" Inherits="app_FuerzaVenta.view_reservas" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <!DOCTYPE html>

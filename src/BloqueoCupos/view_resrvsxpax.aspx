@@ -1,4 +1,4 @@
-<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="../view_resrvsxpax.aspx.vb" Inherits="app_FuerzaVenta.view_resrvsxpax" %>
+<%@ Page Language="vb" AutoEventWireup="false" CodeBehind="view_resrvsxpax.aspx.vb" Inherits="app_FuerzaVenta.view_resrvsxpax" %>
 <%@ Register Src="~/ctr_headerID.ascx" TagPrefix="uc" TagName="header" %>
 <%@ Register Src="~/ctr_sidebarID.ascx" TagPrefix="uc" TagName="sidebar" %>
 <%@ Register Src="~/ctr_footerID.ascx" TagPrefix="uc" TagName="footer" %>
