@@ -80,16 +80,16 @@ Public Class registro
     Public Function EmpReg(str_nombre As String, str_clave As String, str_correo As String, bit_nomina As Boolean) As Boolean
         Dim vl_str_sql As String
         Dim vl_int_cedula As Integer
-        Dim vl_str_en As Integer
+        Dim vl_int_nomina As Integer
         EmpReg = False
         vl_str_sql = Nothing
         vl_int_cedula = 0
-        vl_str_en = 0
+        vl_int_nomina = 0
         If inpFreeID.Checked Then
-            vl_str_en = 0
+            vl_int_nomina = 0
             vl_int_cedula = CInt(txt_codSiproID.Text)
         Else
-            vl_str_en = 1
+            vl_int_nomina = 1
             vl_int_cedula = CInt(txt_cedulaID.Text)
         End If
         vl_str_sql = "insert into Maestro_Seguridad.dbo.Maestro_Usuarios(int_cedula,str_nombre,str_clave,int_rol,bit_status,str_correo,fecha_creacion,str_registro,nomina) values(@cedula,@nombre,@clave,'4','True',@correo,@fecha,@registro,@nomina )"
@@ -100,7 +100,7 @@ Public Class registro
         objAdp.SelectCommand.Parameters.AddWithValue("@correo", If(str_correo, ""))
         objAdp.SelectCommand.Parameters.AddWithValue("@fecha", CStr(DateTime.Today))
         objAdp.SelectCommand.Parameters.AddWithValue("@registro", My.Computer.Name)
-        objAdp.SelectCommand.Parameters.AddWithValue("@nomina", vl_str_en)
+        objAdp.SelectCommand.Parameters.AddWithValue("@nomina", vl_int_nomina)
         Dim objdt As New DataTable
         Try
             objAdp.Fill(objdt)

@@ -144,9 +144,9 @@ Public Class request
         Dim sql As String = Nothing
         Dim da As SqlDataAdapter
         Dim dt As DataTable
-        Dim ParametroInteger As Integer = 0
-        Dim ParametroString As Integer = 0
-        Dim ParametroDecimal As String = Nothing
+        Dim ParametroHoraPago As Integer = 0
+        Dim ParametroDiasRsrva As Integer = 0
+        Dim ParametroGrpMailPpl As String = Nothing
         sql = "select * from dbo.Fv_BloqCupos_Parametros"
         da = New SqlDataAdapter(sql, _str_Conexion)
         dt = New DataTable
@@ -156,14 +156,14 @@ Public Class request
             If dt.Rows.Count > 0 Then
                 Select Case intTipo
                     Case 1 ' para Integer
-                        ParametroInteger = dt.Rows(0).Item(0)
-                        Return ParametroInteger
+                        ParametroHoraPago = dt.Rows(0).Item(0)
+                        Return ParametroHoraPago
                     Case 2
-                        ParametroString = dt.Rows(0).Item(1)
-                        Return ParametroString
+                        ParametroDiasRsrva = dt.Rows(0).Item(1)
+                        Return ParametroDiasRsrva
                     Case 3 ' para String (1)
-                        ParametroDecimal = dt.Rows(0).Item(2)
-                        Return ParametroDecimal
+                        ParametroGrpMailPpl = dt.Rows(0).Item(2)
+                        Return ParametroGrpMailPpl
                     Case Else
                         Return -1
                 End Select

@@ -176,11 +176,11 @@ Public Class RegReserva
         Dim str_ruta As Object = Nothing
         Dim str_HrSalida As Object = Nothing
         Dim str_HrLlegada As Object = Nothing
-        Dim str_ld As Object = Nothing
+        Dim str_cupos As Object = Nothing
         Dim int_nla As Object = Nothing
         Dim str_rt As Object = Nothing
-        Dim dt_fecReserva As Object = Nothing
-        Dim total_ftu As Object = Nothing
+        Dim str_tarifa As Object = Nothing
+        Dim str_localizador As Object = Nothing
         Dim int_moneda As Object = Nothing
         Dim params As String = ""
         If e.CommandName = "regBloq" Then
@@ -189,24 +189,24 @@ Public Class RegReserva
             fila = Convert.ToInt32(e.CommandArgument)
             ' Cell numbers follow the grid's column order, not the query's column order. An empty
             ' field comes through as "&nbsp;" rather than an empty string.
-            total_ftu = grvLstConsultaID.Rows(fila).Cells(7).Text
+            str_localizador = grvLstConsultaID.Rows(fila).Cells(7).Text
             str_fecha = grvLstConsultaID.Rows(fila).Cells(8).Text
             str_la = grvLstConsultaID.Rows(fila).Cells(1).Text
             str_vuelo = grvLstConsultaID.Rows(fila).Cells(2).Text
             str_ruta = grvLstConsultaID.Rows(fila).Cells(3).Text
             str_HrSalida = grvLstConsultaID.Rows(fila).Cells(4).Text
             str_HrLlegada = grvLstConsultaID.Rows(fila).Cells(5).Text
-            str_ld = grvLstConsultaID.Rows(fila).Cells(6).Text
+            str_cupos = grvLstConsultaID.Rows(fila).Cells(6).Text
             int_nla = grvLstConsultaID.Rows(fila).Cells(12).Text
             str_rt = grvLstConsultaID.Rows(fila).Cells(13).Text
-            dt_fecReserva = grvLstConsultaID.Rows(fila).Cells(9).Text
+            str_tarifa = grvLstConsultaID.Rows(fila).Cells(9).Text
             int_moneda = grvLstConsultaID.Rows(fila).Cells(10).Text
 
 
             ' These keys are the contract with the page that reads this query string. Renaming one
             ' breaks that page. Each value is URL-encoded, and an empty cell goes as an empty value.
             Dim q = Function(celda As String) Server.UrlEncode(If(celda = "&nbsp;", "", celda))
-            params = params & "fc=" & q(str_fecha) & "&la=" & q(str_la) & "&vl=" & q(str_vuelo) & "&rt=" & q(str_ruta) & "&hs=" & q(str_HrSalida) & "&hl=" & q(str_HrLlegada) & "&cp=" & q(str_ld) & "&lc=" & q(total_ftu) & "&nla=" & q(int_nla) & "&nr=" & q(str_rt) & "&tf=" & q(dt_fecReserva) & "&mn=" & q(int_moneda)
+            params = params & "fc=" & q(str_fecha) & "&la=" & q(str_la) & "&vl=" & q(str_vuelo) & "&rt=" & q(str_ruta) & "&hs=" & q(str_HrSalida) & "&hl=" & q(str_HrLlegada) & "&cp=" & q(str_cupos) & "&lc=" & q(str_localizador) & "&nla=" & q(int_nla) & "&nr=" & q(str_rt) & "&tf=" & q(str_tarifa) & "&mn=" & q(int_moneda)
 
 
             ' Redirect ends the current response, so nothing after it runs.

@@ -51,16 +51,16 @@ Public Class bloqueos : Inherits System.Web.UI.Page
     Sub llenardiv()
 
         Dim dt As DataTable = Nothing
-        Dim opcFechaM As String = Nothing
-        Dim opcFechaM2 As String = Nothing
+        Dim horaSalida As String = Nothing
+        Dim horaLlegada As String = Nothing
 
-        Dim opcL As String = Nothing
-        Dim opcR As String = Nothing
-        Dim arrr() As String = Nothing
-
+        Dim vuelo As String = Nothing
         Dim localizador As String = Nothing
+        Dim ruta() As String = Nothing
+
         Dim cupos As String = Nothing
         Dim tarifa As String = Nothing
+        Dim moneda As String = Nothing
         Dim fechaReserva As String = Nothing
 
         Try
@@ -75,38 +75,38 @@ Public Class bloqueos : Inherits System.Web.UI.Page
                 For Each row As DataRow In dt.Rows
 
 
-                    opcFechaM = dt.Rows(i)(5).ToString
-                    opcFechaM2 = dt.Rows(i)(6).ToString
+                    horaSalida = dt.Rows(i)(5).ToString
+                    horaLlegada = dt.Rows(i)(6).ToString
 
 
-                    opcL = dt.Rows(i)(3).ToString
-                    opcR = dt.Rows(i)(1).ToString
+                    vuelo = dt.Rows(i)(3).ToString
+                    localizador = dt.Rows(i)(1).ToString
                     ' Column 7 is int_cuposRest, shown under "Cupos". Column 11 is dc_tarifa and
                     ' goes in the price heading. Column 12 is the currency label, shown above it.
-                    localizador = dt.Rows(i)(7).ToString
-                    cupos = dt.Rows(i)(11).ToString
-                    tarifa = dt.Rows(i)(12).ToString
+                    cupos = dt.Rows(i)(7).ToString
+                    tarifa = dt.Rows(i)(11).ToString
+                    moneda = dt.Rows(i)(12).ToString
                     fechaReserva = dt.Rows(i)(10).ToString
 
                     ' The route must hold origin and destination separated by a space, e.g. "CCS
-                    ' MIA" gives "CCS" and "MIA". With no space, arrr(1) throws and the Catch
+                    ' MIA" gives "CCS" and "MIA". With no space, ruta(1) throws and the Catch
                     ' leaves the page without cards.
-                    arrr = Split(dt.Rows(i)(4).ToString, " ")
+                    ruta = Split(dt.Rows(i)(4).ToString, " ")
                     ' The duration and "Direct" labels are fixed text, not taken from the row.
                     sb.Append("<li class='list-item'><div class='list-item-inner'><div class='list-item-footer' style='margin-left: 0;'>" &
                               "<div class='list-item-logo'><img src='../img/la/laser.png' alt='' style='height:130px;width:100%'/></div></div>" &
                               "<div class='list-item-main'><div class='list-item-top'><div class='list-item-content'><div class='list-item-content-left'>" &
-                              "<div class='text-bold text-base'>" & opcFechaM & "</div><span class='small reveal-block'>" & arrr(0) & "</span></div>" &
+                              "<div class='text-bold text-base'>" & horaSalida & "</div><span class='small reveal-block'>" & ruta(0) & "</span></div>" &
                               "<div class='list-item-content-line-wrapper small'><div class='list-item-content-line-top'>6h 50m</div>" &
                               "<div class='list-item-content-line'></div><div class='list-item-content-line-bottom text-primary'>Direct</div></div>" &
-                              "<div class='list-item-content-right'><div class='text-bold text-base'>" & opcFechaM2 & "</div><span class='small reveal-block'>" & arrr(1) & "</span></div>" &
+                              "<div class='list-item-content-right'><div class='text-bold text-base'>" & horaLlegada & "</div><span class='small reveal-block'>" & ruta(1) & "</span></div>" &
                               "</div></div><hr class='divider divider-wide' style='margin-left: 20%;'><div class='list-item-bottom'><div class='list-item-content'>" &
-                              "<div class='list-item-content-left'><div class='text-bold text-base'>" & opcL & "</div><span class='small reveal-block'>N° Vuelo</span></div>" &
-                              "<div class='list-item-content-line-wrapper small'><div class='list-item-content-line-top'>" & opcR & "</div>" &
+                              "<div class='list-item-content-left'><div class='text-bold text-base'>" & vuelo & "</div><span class='small reveal-block'>N° Vuelo</span></div>" &
+                              "<div class='list-item-content-line-wrapper small'><div class='list-item-content-line-top'>" & localizador & "</div>" &
                               "<div class='list-item-content-line-bottom'><span class='text-primary-dr'>Localizador</span></div></div>" &
-                              "<div class='list-item-content-right'><div class='text-bold text-base'>" & localizador & "</div><span class='small reveal-block'>Cupos</span></div>" &
-                              "</div></div></div><div class='list-item-footer'><span class='small'>" & tarifa & "</span>" &
-                              "<h5 class='text-bold list-item-price'>" & cupos & "</h5><a class='btn btn-info btn-xs btn-no-shadow' href='#'>select</a></div></div>" &
+                              "<div class='list-item-content-right'><div class='text-bold text-base'>" & cupos & "</div><span class='small reveal-block'>Cupos</span></div>" &
+                              "</div></div></div><div class='list-item-footer'><span class='small'>" & moneda & "</span>" &
+                              "<h5 class='text-bold list-item-price'>" & tarifa & "</h5><a class='btn btn-info btn-xs btn-no-shadow' href='#'>select</a></div></div>" &
                               "<div class='small text-gray-light list-item-subtitle'>Fecha Reserva: " & fechaReserva & "</div></li>")
 
 

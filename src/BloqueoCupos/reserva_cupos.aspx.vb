@@ -376,7 +376,7 @@ Public Class reserva_cupos
         GridCols = grvCupoPaxID.Columns.Count - 1 ' el '-1' es para removerle la columna del checkBox que se le agrega por defecto
 
         Dim intRowsAux As Integer = 0
-        Dim intColsAux As Integer = 0
+        Dim rowIndex As Integer = 0
 
 
         If GridRows = 0 Then
@@ -510,8 +510,8 @@ Public Class reserva_cupos
             'Variables para el Registro de Pax en la reserva
             Dim dblTarifa As Double = CDbl(inpTarifaID.Value)
             Dim dblTarifaTotal As Double = 0
-            Dim strHora2 As Date = Date.Now
-            Dim strHoraSistema As String = CDate(strHora2.ToString("dd/MM/yyyy HH:mm:ss"))
+            Dim dtHoraSistema As Date = Date.Now
+            Dim strHoraSistema As String = CDate(dtHoraSistema.ToString("dd/MM/yyyy HH:mm:ss"))
             strHoraSistema = strHoraSistema.Replace("a.m.", "")
             strHoraSistema = strHoraSistema.Replace("p.m.", "")
             dblTarifaTotal = (dblTarifa * CInt(GridRows))
@@ -550,7 +550,7 @@ Public Class reserva_cupos
 
                 Dim strQuery As String = Nothing
                 intUltimoId = 0
-                intColsAux = 0
+                rowIndex = 0
 
                 'Pax de la reserva
                 If ViewState("CurrentTable") IsNot Nothing Then
@@ -585,12 +585,12 @@ Public Class reserva_cupos
 
 
                             For i As Integer = 1 To dtCurrentTable.Rows.Count
-                                txtNamePax = CType(grvCupoPaxID.Rows(intColsAux).Cells(1).FindControl("txtNamePaxID"), TextBox)
-                                txtApell = CType(grvCupoPaxID.Rows(intColsAux).Cells(2).FindControl("txtApellPaxID"), TextBox)
-                                txtDniPaxID = CType(grvCupoPaxID.Rows(intColsAux).Cells(3).FindControl("txtDniPaxID"), TextBox)
-                                txtTlfno = CType(grvCupoPaxID.Rows(intColsAux).Cells(4).FindControl("txtTlfnoPaxID"), TextBox)
-                                txtFecNacim = CType(grvCupoPaxID.Rows(intColsAux).Cells(5).FindControl("txtFecNcmntoPaxID"), TextBox)
-                                txtCodFact = CType(grvCupoPaxID.Rows(intColsAux).Cells(6).FindControl("txtCodFactuID"), TextBox)
+                                txtNamePax = CType(grvCupoPaxID.Rows(rowIndex).Cells(1).FindControl("txtNamePaxID"), TextBox)
+                                txtApell = CType(grvCupoPaxID.Rows(rowIndex).Cells(2).FindControl("txtApellPaxID"), TextBox)
+                                txtDniPaxID = CType(grvCupoPaxID.Rows(rowIndex).Cells(3).FindControl("txtDniPaxID"), TextBox)
+                                txtTlfno = CType(grvCupoPaxID.Rows(rowIndex).Cells(4).FindControl("txtTlfnoPaxID"), TextBox)
+                                txtFecNacim = CType(grvCupoPaxID.Rows(rowIndex).Cells(5).FindControl("txtFecNcmntoPaxID"), TextBox)
+                                txtCodFact = CType(grvCupoPaxID.Rows(rowIndex).Cells(6).FindControl("txtCodFactuID"), TextBox)
                                 expnacim = CType(IIf(txtFecNacim.Text = "", Nothing, txtFecNacim.Text), Date)
                                 intMoneda = 0
 
@@ -603,7 +603,7 @@ Public Class reserva_cupos
                                 End If
 
                                 If objRequest.Alerta_CuposxLocalizador(txt_localizadorID.Text) = "-1" Then
-                                    DeshacerReserva(intUltimoId, intColsAux)
+                                    DeshacerReserva(intUltimoId, rowIndex)
                                     dv_regOkID.Visible = False
                                     dv_errorID.Visible = True
                                     lbl_errorID.Text = "La cantidad de cupos para el localizador estan agotados."
@@ -653,7 +653,7 @@ Public Class reserva_cupos
                                 Try
                                     adaptador1.Fill(tablaResult1)
                                 Catch ex As Exception
-                                    DeshacerReserva(intUltimoId, intColsAux)
+                                    DeshacerReserva(intUltimoId, rowIndex)
                                     dv_regOkID.Visible = False
                                     dv_errorID.Visible = True
                                     lbl_errorID.Text = "Hubo un error. Contacte al administrador del sistema."
@@ -663,7 +663,7 @@ Public Class reserva_cupos
 
                                 drCurrentRow = dtCurrentTable.NewRow()
                                 drCurrentRow("RowNumber") = i + 1
-                                intColsAux = intColsAux + 1
+                                rowIndex = rowIndex + 1
                             Next
 
                         End If
@@ -708,7 +708,7 @@ Public Class reserva_cupos
                     FirstGridViewRow()
 
                     'Inicializar campos
-                    IniciarlizarCampos()
+                    InicializarCampos()
                     lbl_RegOkID.Text = "La reserva fue registrada correctamente. Tiene 24 horas para registrar el pago. N° reserva: " & intUltimoId
                 End If
 
@@ -739,7 +739,7 @@ Public Class reserva_cupos
         adaptador.Fill(New DataTable)
     End Sub
 
-    Sub IniciarlizarCampos()
+    Sub InicializarCampos()
         txt_fecRsvID.Text = Nothing
         txt_localizadorID.Text = Nothing
         inpNroVueloID.Value = Nothing

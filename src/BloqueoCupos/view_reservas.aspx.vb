@@ -179,7 +179,7 @@ Public Class view_reservas
 
     Protected Sub grvReservasID_RowCommand(sender As Object, e As GridViewCommandEventArgs)
         Dim index As Integer = 0
-        Dim intNroReserva As String = CInt(0)
+        Dim intNroReserva As Integer = 0
 
         If e.CommandName = "editReg" Then
             index = Convert.ToInt32(e.CommandArgument)
@@ -416,7 +416,7 @@ Public Class view_reservas
 
     Protected Sub grvPaxCupoID_RowCommand(sender As Object, e As GridViewCommandEventArgs)
         Dim index As Integer = 0
-        Dim intNroReserva As String = CInt(0)
+        Dim intIdPax As Integer = 0
         Dim intCedula As Integer = 0
         Dim bitEstatus As Boolean = False
         Dim strEstatus As String = Nothing 'Str Nuevo status que se le asignó al cupo
@@ -424,7 +424,7 @@ Public Class view_reservas
         If e.CommandName = "btn_actCupo" Then
             index = Convert.ToInt32(e.CommandArgument)
 
-            intNroReserva = CInt(grvPaxCupoID.Rows(index).Cells(0).Text)
+            intIdPax = CInt(grvPaxCupoID.Rows(index).Cells(0).Text)
             intCedula = CInt(grvPaxCupoID.Rows(index).Cells(3).Text)
             strEstatus = grvPaxCupoID.Rows(index).Cells(11).Text
 
@@ -438,7 +438,7 @@ Public Class view_reservas
             End If
 
             'Cambiar status del cupo en la validación del registro
-            sSQL = "UPDATE dbo.FV_BlqCupos_RegPaxCupos SET id_status = @status" & " WHERE id_pax = " & intNroReserva & " UPDATE dbo.FV_BlqCupos_RegPaxCupos_BK SET id_status = @status" & " WHERE id_pax = " & intNroReserva
+            sSQL = "UPDATE dbo.FV_BlqCupos_RegPaxCupos SET id_status = @status" & " WHERE id_pax = " & intIdPax & " UPDATE dbo.FV_BlqCupos_RegPaxCupos_BK SET id_status = @status" & " WHERE id_pax = " & intIdPax
 
             Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
             da.SelectCommand.Parameters.AddWithValue("@status", Drp.SelectedValue.ToString)
@@ -482,9 +482,9 @@ Public Class view_reservas
                 Dim strCorreosAVE As String = "coordinacion1@empresa.example;coordinacion2@empresa.example"
 
                 If Session("User_CI").ToString = "10000001" Or Session("User_CI").ToString = "10000002" Or Session("User_CI").ToString = "10000003" Or Session("User_CI").ToString = "10000004" Or Session("User_CI").ToString = "10000011" Or Session("User_CI").ToString = "10000008" Or Session("User_CI").ToString = "10000009" Or Session("User_CI").ToString = "10000010" Then
-                    objRequest.EnviarCorreo(Session("user_correo").ToString, "<html><body>Actualización de Cupo<br/><br/>ID Registro: " & intNroReserva.ToString & "<br/>Nombre Asesor: " & Session("user_nombre").ToString & "<br/>Localizador: " & sp_localizadorID.InnerText & "<br/>N° Reserva: " & lbl_intReservaID.InnerText & "<br/>DNI Pasajero: " & intCedula & "<br/>Fecha Reserva: " & sp_fecrsrvaID.InnerText & "</body></html>", "tecnologia@empresa.example", strCorreosAVE, "Sistema de Reservas de cupos - Actualización en los cupos de una reserva")
+                    objRequest.EnviarCorreo(Session("user_correo").ToString, "<html><body>Actualización de Cupo<br/><br/>ID Registro: " & intIdPax.ToString & "<br/>Nombre Asesor: " & Session("user_nombre").ToString & "<br/>Localizador: " & sp_localizadorID.InnerText & "<br/>N° Reserva: " & lbl_intReservaID.InnerText & "<br/>DNI Pasajero: " & intCedula & "<br/>Fecha Reserva: " & sp_fecrsrvaID.InnerText & "</body></html>", "tecnologia@empresa.example", strCorreosAVE, "Sistema de Reservas de cupos - Actualización en los cupos de una reserva")
                 Else
-                    objRequest.EnviarCorreo(Session("user_correo").ToString, "<html><body>Actualización de Cupo<br/><br/>ID Registro: " & intNroReserva.ToString & "<br/>Nombre Asesor: " & Session("user_nombre").ToString & "<br/>N° Reserva: " & lbl_intReservaID.InnerText & "<br/>DNI Pasajero: " & intCedula & "<br/>Fecha Reserva: " & sp_fecrsrvaID.InnerText & "</body></html>", "tecnologia@empresa.example", strCorreosAVE, "Sistema de Reservas de cupos - Actualización en los cupos de una reserva")
+                    objRequest.EnviarCorreo(Session("user_correo").ToString, "<html><body>Actualización de Cupo<br/><br/>ID Registro: " & intIdPax.ToString & "<br/>Nombre Asesor: " & Session("user_nombre").ToString & "<br/>N° Reserva: " & lbl_intReservaID.InnerText & "<br/>DNI Pasajero: " & intCedula & "<br/>Fecha Reserva: " & sp_fecrsrvaID.InnerText & "</body></html>", "tecnologia@empresa.example", strCorreosAVE, "Sistema de Reservas de cupos - Actualización en los cupos de una reserva")
                 End If
 
             Catch ex As Exception
@@ -497,27 +497,27 @@ Public Class view_reservas
             Dim id_pax As String
             id_pax = grvPaxCupoID.DataKeys(index2).Values("id_pax").ToString().Trim()
 
-            Dim Uplad As FileUpload
+            Dim Upload As FileUpload
             Dim Stream As System.IO.Stream
             Dim Len As Integer
             Dim Input() As [Byte]
-            Uplad = grvPaxCupoID.Rows(index2).FindControl("FileUpload1")
+            Upload = grvPaxCupoID.Rows(index2).FindControl("FileUpload1")
 
-            Stream = Uplad.PostedFile.InputStream
-            Len = Uplad.PostedFile.ContentLength
+            Stream = Upload.PostedFile.InputStream
+            Len = Upload.PostedFile.ContentLength
             ReDim Input(Len - 1)
             Stream.Read(Input, 0, Len)
 
 
-            Dim extension As String = IO.Path.GetExtension(Uplad.PostedFile.FileName)
+            Dim extension As String = IO.Path.GetExtension(Upload.PostedFile.FileName)
             Dim fullpath As String = Nothing
 
             If My.Computer.FileSystem.DirectoryExists(str_rutFileNew) Then
-                If Uplad.HasFile Then
+                If Upload.HasFile Then
                     Try
                         fullpath = str_rutFileNew & id_pax
 
-                        Dim strNombreArchivo As String = IO.Path.GetFileName(Uplad.FileName)
+                        Dim strNombreArchivo As String = IO.Path.GetFileName(Upload.FileName)
                         Dim strCarpeta As String = IO.Path.GetFullPath(fullpath).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
                         Dim strDestino As String = IO.Path.GetFullPath(IO.Path.Combine(strCarpeta, strNombreArchivo))
 
@@ -532,7 +532,7 @@ Public Class view_reservas
                             My.Computer.FileSystem.CreateDirectory(fullpath)
                         End If
 
-                        Uplad.PostedFile.SaveAs(strDestino)
+                        Upload.PostedFile.SaveAs(strDestino)
 
                         dv_errorID.Visible = False
                         dv_regOkID.Visible = True

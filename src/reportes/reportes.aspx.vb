@@ -25,21 +25,21 @@ Public Class reportes
     Public Sub GrvRptVentasDol_Consulta()
         Dim c_strConsulta As String = Nothing
         Dim SqlAdaptador As SqlDataAdapter
-        Dim batchDataSet As DataTable
+        Dim dtReporte As DataTable
 
         ' TAX is BOL14 plus BOL15, NETO is BOL19 minus BOL14 (100 and 12 give 88); FEE, FP and
         ' TRANS are fixed literals on every row.
         c_strConsulta = "select BOL01,BOL03,BOL04,BOL13,(BOL14+BOL15) as TAX,'0.00' as FEE,BOL14,(BOL19-BOL14) as NETO,'CA' as FP,'TKTT' as TRANS,BOL28 from SIPRODATA.dbo.A_BOL002 where BOL01 in ('0370017042','0370017043','0370017044','0370017045','0370017046')"
 
         SqlAdaptador = New SqlDataAdapter(c_strConsulta, constante._str_Conexion)
-        batchDataSet = New DataTable()
+        dtReporte = New DataTable()
 
 
         Try
             ' Fill opens and closes the connection itself when it is not already open.
-            SqlAdaptador.Fill(batchDataSet)
-            If batchDataSet.Rows.Count() > 0 Then
-                grvRptVentaDolID.DataSource = batchDataSet
+            SqlAdaptador.Fill(dtReporte)
+            If dtReporte.Rows.Count() > 0 Then
+                grvRptVentaDolID.DataSource = dtReporte
                 grvRptVentaDolID.DataBind()
                 grvRptVentaDolID.UseAccessibleHeader = True
                 ' HeaderRow exists only after DataBind, so this must follow it; the header then
@@ -47,14 +47,14 @@ Public Class reportes
                 grvRptVentaDolID.HeaderRow.TableSection = TableRowSection.TableHeader
 
             Else
-                batchDataSet = Nothing
+                dtReporte = Nothing
                 grvRptVentaDolID.EmptyDataText = "No hay Registros"
                 grvRptVentaDolID.DataSource = Nothing
                 grvRptVentaDolID.DataBind()
             End If
 
         Catch ex As Exception
-            batchDataSet = Nothing
+            dtReporte = Nothing
             grvRptVentaDolID.EmptyDataText = "Error en la consulta"
             grvRptVentaDolID.DataSource = Nothing
             grvRptVentaDolID.DataBind()
