@@ -155,13 +155,13 @@ Public Class request
             da.Fill(dt)
             If dt.Rows.Count > 0 Then
                 Select Case intTipo
-                    Case 1 ' para Integer
+                    Case TipoParm.intHoraPago
                         ParametroHoraPago = dt.Rows(0).Item(0)
                         Return ParametroHoraPago
-                    Case 2
+                    Case TipoParm.intDiasRsrva
                         ParametroDiasRsrva = dt.Rows(0).Item(1)
                         Return ParametroDiasRsrva
-                    Case 3 ' para String (1)
+                    Case TipoParm.strGrpMailPpl
                         ParametroGrpMailPpl = dt.Rows(0).Item(2)
                         Return ParametroGrpMailPpl
                     Case Else

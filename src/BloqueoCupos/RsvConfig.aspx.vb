@@ -210,7 +210,7 @@ Public Class RsvConfig
             Dim strRegistro As String = Nothing
             Dim strTotalFtu As String = Nothing
 
-            If intMoneda = 1 Then
+            If intMoneda = Tipo_Moneda.Nacional Then
 
                 strQuery = "insert into dbo.Fv_BloqCupos_CuposxLocalizador(str_localizador,int_cupos,dt_fecReg,str_registro,int_cuposRest,int_la,dt_fecReserva,str_vuelo,id_ruta,int_moneda,comision,iva_tkt,tax_tkt,service_fee,tarifa,total_ftu,Activo)values(@localizador,@cupos,@fecReg,@registro,@cuposRest,@la,@fecReserva,@vuelo,@ruta,@moneda,@comision,@ivaTkt,@taxTkt,@serviceFee,@tarifa,@totalFtu,1) "
                 strRegistro = Session("user_nombre").ToString
@@ -219,7 +219,7 @@ Public Class RsvConfig
 
             End If
 
-            If intMoneda = 2 Then
+            If intMoneda = Tipo_Moneda.Internacional Then
                 strQuery = "insert into dbo.Fv_BloqCupos_CuposxLocalizador(str_localizador,int_cupos,dt_fecReg,str_registro,int_cuposRest,int_la,dt_fecReserva,str_vuelo,id_ruta,int_moneda,comision,iva_tkt,tax_tkt,service_fee,tarifa,total_ftu,Activo)values(@localizador,@cupos,@fecReg,@registro,@cuposRest,@la,@fecReserva,@vuelo,@ruta,@moneda,@comision,@ivaTkt,@taxTkt,@serviceFee,@tarifa,@totalFtu,1) "
                 strRegistro = Session("user_nombre").ToString
                 ' Currency 2 stores the raw fare as total_ftu, not the computed invoice.
@@ -320,7 +320,7 @@ Public Class RsvConfig
         lblClnt_ServFeeID.InnerText = FormatNumber(dblServFeeFact, 2)
         Dim dblIvaServiceFact As Double = 0R
         ' Service fee tax is a fixed 12%; a fee of 50.00 gives 6.00.
-        dblIvaServiceFact = dblServFeeFact * 0.12
+        dblIvaServiceFact = dblServFeeFact * (_Iva_ServFee / 100)
         lblClnt_IvaServfeeID.InnerText = FormatNumber(dblIvaServiceFact, 2)
         Dim dblTotServs As Double = 0R
         dblTotServs = dblTarifa + dblIvaTkt + dblTaxTkt

@@ -27,9 +27,9 @@ Public Class bloq_reportes : Inherits System.Web.UI.Page
 
         ' Only currencies 1 and 2 add a filter. Otherwise strMoneda stays Nothing, concatenates as
         ' empty, and all currencies are listed.
-        If moneda = 1 Then
+        If moneda = Tipo_Moneda.Nacional Then
             strMoneda = "and CP.int_moneda = 1 "
-        ElseIf moneda = 2 Then
+        ElseIf moneda = Tipo_Moneda.Internacional Then
             strMoneda = "and CP.int_moneda = 2 "
         Else
             strMoneda = Nothing

@@ -595,11 +595,11 @@ Public Class reserva_cupos
                                 intMoneda = 0
 
                                 If inpMonedaID.Value = "Bs.F" Then
-                                    intMoneda = 1
+                                    intMoneda = Tipo_Moneda.Nacional
                                 End If
 
                                 If inpMonedaID.Value = "US" Then
-                                    intMoneda = 2
+                                    intMoneda = Tipo_Moneda.Internacional
                                 End If
 
                                 If objRequest.Alerta_CuposxLocalizador(txt_localizadorID.Text) = "-1" Then

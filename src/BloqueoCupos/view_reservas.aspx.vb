@@ -48,9 +48,9 @@ Public Class view_reservas
         If lstReportesID.SelectedValue = 1 Then
             intOpt = lstMonedaID.SelectedValue
 
-            If intOpt = 1 Then
+            If intOpt = Tipo_Moneda.Nacional Then
                 strMoneda = "and CL.int_moneda = 1 ORDER BY CR.id_reserva DESC"
-            ElseIf intOpt = 2 Then
+            ElseIf intOpt = Tipo_Moneda.Internacional Then
                 strMoneda = "and CL.int_moneda = 2 ORDER BY CR.id_reserva DESC"
             Else
                 strMoneda = "ORDER BY CR.id_reserva DESC"
@@ -120,9 +120,9 @@ Public Class view_reservas
 
         intOpt = lstMonedaID.SelectedValue
 
-        If intOpt = 1 Then
+        If intOpt = Tipo_Moneda.Nacional Then
             strMoneda = "and CP.int_moneda = 1 "
-        ElseIf intOpt = 2 Then
+        ElseIf intOpt = Tipo_Moneda.Internacional Then
             strMoneda = "and CP.int_moneda = 2 "
         Else
             strMoneda = Nothing
@@ -360,19 +360,19 @@ Public Class view_reservas
                         Dim strStatus As String = rowView("str_estatus").ToString
 
                         If strStatus = "Reservado" Then
-                            Drp.SelectedValue = 1
+                            Drp.SelectedValue = Status_Pax.Reservado
                         ElseIf strStatus = "Pagado" Then
-                            Drp.SelectedValue = 2
+                            Drp.SelectedValue = Status_Pax.Pagado
                         ElseIf strStatus = "Emitido" Then
-                            Drp.SelectedValue = 3
+                            Drp.SelectedValue = Status_Pax.Emitido
                         ElseIf strStatus = "Anulado" Then
-                            Drp.SelectedValue = 4
+                            Drp.SelectedValue = Status_Pax.Anulado
                         ElseIf strStatus = "Emitido(Sin Confirmar Pago)" Then
-                            Drp.SelectedValue = 7
+                            Drp.SelectedValue = Status_Pax.Emitido_Sin_Confirmar_Pago
                         ElseIf strStatus = "Emitido(Pago Confirmado)" Then
-                            Drp.SelectedValue = 8
+                            Drp.SelectedValue = Status_Pax.Emitido_Pago_Confirmado
                         ElseIf strStatus = "Facturado" Then
-                            Drp.SelectedValue = 9
+                            Drp.SelectedValue = Status_Pax.Facturado
                         Else
                             Drp.Text = "Sin Estatus"
                         End If
@@ -433,7 +433,7 @@ Public Class view_reservas
             Dim Drp As DropDownList = CType(grvPaxCupoID.Rows(index).Cells(6).FindControl("lstStatusCupoID"), DropDownList)
             Dim sSQL As String = Nothing
 
-            If Drp.SelectedValue.ToString = "4" Then
+            If Drp.SelectedValue = CStr(Status_Pax.Anulado) Then
                 bitEstatus = True
             End If
 
@@ -898,11 +898,11 @@ Public Class view_reservas
 
         Dim strQuery_Pax As String = Nothing
 
-        If Drp.Text = 2 Then
+        If Drp.Text = Status_Pax.Pagado Then
             dv_AdjPagoID.Attributes.Add("class", "portfolio-modal modal fade in")
             dv_AdjPagoID.Style.Add("display", "block")
         Else
-            If Drp.Text = 4 Then
+            If Drp.Text = Status_Pax.Anulado Then
 
                 Dim int_cuposRsrv As Integer = CInt(sp_cuposTomdsRsrvID.InnerText)
                 Dim int_cuposRest As Integer = CInt(sp_cupoRsrvdoID.InnerText) + 1  'El cupo se restaura al empastre
@@ -933,7 +933,7 @@ Public Class view_reservas
                 da.Fill(dt)
 
                 Dim strCorreosAVE As String = "coordinacion1@empresa.example;coordinacion2@empresa.example"
-                If Drp.Text = 2 Then 'si se notifica que un registro pasó a estatus "Pagado"
+                If Drp.Text = Status_Pax.Pagado Then 'si se notifica que un registro pasó a estatus "Pagado"
                     If sp_monedaID.InnerText = "USD" Then
                         strCorreosAVE += ";grupoventas@empresa.example"
                     End If
