@@ -48,7 +48,7 @@ Public Class registro
 
                     If dtTbl.Rows.Count > 0 Then
                         If inpFreeID.Checked Then
-                            bit_nomina = 0
+                            bit_nomina = False
                             vl_str_nombre_res = dtTbl.Rows(0).Item(1).ToString
                             vl_str_correo_res = txt_emailFreeID.Text
                         Else

@@ -27,8 +27,6 @@ Public Class login
         Dim userNombre As String = Nothing
         Dim userCorreo As String = Nothing
 
-        Dim userCI As String = Nothing
-
         Try
             da.Fill(dt)
             If dt.Rows.Count > 0 Then

@@ -17,9 +17,6 @@ Public Class recuperarclave
         Dim userNombre As String = Nothing
         Dim userClave As String = Nothing
 
-        Dim User As Boolean = False
-        Dim existeUser As Boolean = False
-
         strQuery = "select int_cedula,str_nombre,str_clave,int_rol,bit_status,str_correo from" & _
         " Maestro_Seguridad.dbo.Maestro_Usuarios where bit_status = 1 and int_cedula = @cedula"
 

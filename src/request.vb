@@ -9,7 +9,6 @@ Public Class request
         Dim colUsuario As New Collection
         Dim cmd As New SqlCommand("sp_FV_UserLogin")
         Dim band As Boolean = False
-        Dim totusuraios As Integer = 0
 
         Try
             cmd.Parameters.AddWithValue("int_cedula", int_idcedula)
@@ -91,7 +90,6 @@ Public Class request
 
             Case 3 ' validacion de numero de cedula
                 sql = Nothing
-                int_dnipax = int_dnipax
                 sql = "select id_pax,int_nroReserva,int_cedula from dbo.FV_BlqCupos_RegPaxCupos as CR inner join dbo.Fv_BloqCupos_Reservas as RR on CR.int_nroReserva = RR.id_reserva where CR.int_cedula = @int_dnipax and RR.str_nroLocalizador = @str_noLocalizador and CR.id_status <> 4"
                 da = New SqlDataAdapter(sql, _str_Conexion)
                 da.SelectCommand.Parameters.AddWithValue("@int_dnipax", CStr(int_dnipax))
@@ -116,7 +114,6 @@ Public Class request
 
     Function EnviarCorreo(ByVal str_mailTo As String, Optional ByVal str_cuerpoMnsje As String = Nothing, Optional ByVal str_mailFrom As String = Nothing, Optional ByVal str_mailToCopy As String = Nothing, Optional ByVal str_Asunto As String = Nothing) As Boolean
         Dim cmd As New SqlCommand("sp_FV_EnviarCorreo")
-        Dim dr As SqlDataReader = Nothing
 
         Try
 

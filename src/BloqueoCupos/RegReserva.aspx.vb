@@ -117,12 +117,10 @@ Public Class RegReserva
                 dv_cnsltVaciaID.Visible = False
 
                 Dim intFilas As Integer = 0
-                Dim intColumnas As Integer = 0
                 Dim tabla As GridView
                 tabla = grvLstConsultaID
 
                 intFilas = tabla.Rows.Count
-                intColumnas = tabla.Columns.Count - 1
 
                 If intFilas > 0 Then
                     For i = 0 To intFilas - 1

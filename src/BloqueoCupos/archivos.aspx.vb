@@ -17,9 +17,6 @@ Public Class archivos
 
         Dim str_dir_pax As ObjectModel.ReadOnlyCollection(Of String) = Nothing
         Dim str_archivos As ObjectModel.ReadOnlyCollection(Of String) = Nothing
-        Dim strMyString() As String = Nothing
-        Dim strAuxiliar() As String
-        Dim str_nombre As String = Nothing
         Dim str_temp_pax As String = Nothing
         Dim dt_archivos As New DataTable
         Dim strNuevaRuta As String = Nothing
@@ -70,11 +67,9 @@ Public Class archivos
                         Dim iRowIndex As Integer = Convert.ToInt32(e.CommandArgument)
                         Dim rowSelected As GridViewRow = Grdvw_archID.Rows(iRowIndex)
                         Dim name_archivo As TableCell = rowSelected.Cells(0)
-                        Dim strnombre As String = name_archivo.Text
 
 
                         dv_errordirectoryID.Visible = False
-                        Dim str_rpta As String = ""
                         Dim sfi As New IO.FileInfo(strNuevaRuta & "\" & IO.Path.GetFileName(Server.HtmlDecode(name_archivo.Text)))
                         Response.Clear()
                         Response.ClearHeaders()

@@ -27,7 +27,7 @@ Public Class bloqueos : Inherits System.Web.UI.Page
     Private Function GetData() As DataTable
 
 
-        Dim query As Object = Nothing
+        Dim query As String = Nothing
         ' llenardiv reads these columns by position, so reordering or inserting a column changes
         ' what each card shows. The CASE has no ELSE, so other currency codes come back null.
         query = "SELECT CL.id,CL.str_localizador,LA.str_descripcion, CL.str_vuelo,CR.str_ruta,CR.str_hora_salida, CR.str_hora_llegada,CL.int_cuposRest,LA.id_la, CR.id_ruta,CL.dt_fecReserva,CR.dc_tarifa,CASE CL.int_moneda WHEN '1' THEN 'Bs.F' WHEN '2' THEN 'USD' END AS int_moneda FROM dbo.Fv_BloqCupos_CuposxLocalizador AS CL INNER JOIN dbo.Fv_BlqCupos_Aerolineas AS LA ON CL.int_la = LA.id_la INNER JOIN dbo.Fv_BlqCupos_Rutas AS CR ON CL.id_ruta = CR.id_ruta WHERE CL.dt_fecReserva = '2018-05-30' AND CR.bit_activo = 1"

@@ -151,7 +151,6 @@ Public Class reserva_cupos
     Function UltmIdReserva() As Integer
         Dim strQuery As String = Nothing
         Dim intNroReserva As Integer = 0
-        Dim strTxtNroReserva As String = "N° Reserva #"
 
         strQuery = "select top(1) id_reserva from dbo.Fv_BloqCupos_Reservas order by id_reserva desc"
         Dim adaptador As New SqlDataAdapter(strQuery, _str_Conexion)
@@ -371,11 +370,7 @@ Public Class reserva_cupos
         'COntador de filas en el gridView
         Dim GridRows As Integer = 0
         GridRows = grvCupoPaxID.Rows.Count
-        'Contador de Columnas en el GridView
-        Dim GridCols As Integer = 0
-        GridCols = grvCupoPaxID.Columns.Count - 1 ' el '-1' es para removerle la columna del checkBox que se le agrega por defecto
 
-        Dim intRowsAux As Integer = 0
         Dim rowIndex As Integer = 0
 
 
@@ -505,7 +500,6 @@ Public Class reserva_cupos
             Dim strHoraSalida As String = tmp_horasdaID.Value
             Dim strHoraLlegada As String = tmp_horalldaID.Value
             Dim intUltimoId As Integer = 0
-            Dim diffDay As Integer = 0
 
             'Variables para el Registro de Pax en la reserva
             Dim dblTarifa As Double = CDbl(inpTarifaID.Value)
@@ -514,7 +508,7 @@ Public Class reserva_cupos
             Dim strHoraSistema As String = CDate(dtHoraSistema.ToString("dd/MM/yyyy HH:mm:ss"))
             strHoraSistema = strHoraSistema.Replace("a.m.", "")
             strHoraSistema = strHoraSistema.Replace("p.m.", "")
-            dblTarifaTotal = (dblTarifa * CInt(GridRows))
+            dblTarifaTotal = (dblTarifa * GridRows)
 
             'Mandar a validar los cupos del localizador seleccionado que se esta registrando 
             InfoCupos(intTotalCupos, intRestCupos)
@@ -581,7 +575,6 @@ Public Class reserva_cupos
                             Dim txtCodFact As TextBox
                             Dim expnacim As Date
                             Dim intMoneda As Integer = 0
-                            Dim strMoneda As String
 
 
                             For i As Integer = 1 To dtCurrentTable.Rows.Count
@@ -602,7 +595,7 @@ Public Class reserva_cupos
                                     intMoneda = Tipo_Moneda.Internacional
                                 End If
 
-                                If objRequest.Alerta_CuposxLocalizador(txt_localizadorID.Text) = "-1" Then
+                                If objRequest.Alerta_CuposxLocalizador(txt_localizadorID.Text) = -1 Then
                                     DeshacerReserva(intUltimoId, rowIndex)
                                     dv_regOkID.Visible = False
                                     dv_errorID.Visible = True
@@ -641,7 +634,7 @@ Public Class reserva_cupos
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@apellidos", txtApell.Text)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@nombres", txtNamePax.Text)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@cedula", txtDniPaxID.Text)
-                                adaptador1.SelectCommand.Parameters.AddWithValue("@telefono", txtTlfno.Text.ToString())
+                                adaptador1.SelectCommand.Parameters.AddWithValue("@telefono", txtTlfno.Text)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@registro", strUserAsesor)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@localizador", txt_localizadorID.Text)
                                 adaptador1.SelectCommand.Parameters.AddWithValue("@fecNacimiento", IIf(txtFecNacim.Text = "", DBNull.Value, CStr(expnacim)))
@@ -933,7 +926,6 @@ Public Class reserva_cupos
 
             Dim rowIndex As Integer = 0
             rowIndex = Convert.ToInt32(e.CommandArgument)
-            Dim strDocFinal As String = Nothing
 
 
             'Pax Ida

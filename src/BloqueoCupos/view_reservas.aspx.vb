@@ -77,9 +77,6 @@ Public Class view_reservas
                     grvReservasID.UseAccessibleHeader = True
                     grvReservasID.HeaderRow.TableSection = TableRowSection.TableHeader
 
-                    Dim totalRows As Integer = grvReservasID.Rows.Count
-                    Dim lastCol As Integer = grvReservasID.Columns.Count - 1
-
                     If dt.Rows.Count > 0 Then
 
                         For i As Integer = 0 To dt.Rows.Count - 1
@@ -288,7 +285,6 @@ Public Class view_reservas
                 inpLocalKiuID.Value = dt.Rows(0)(12).ToString
 
                 Dim totalRows As Integer = grvPaxCupoID.Rows.Count
-                Dim lastCol As Integer = grvPaxCupoID.Columns.Count - 1
 
                 If totalRows > 0 Then
                     For i As Integer = 0 To totalRows - 1
@@ -330,7 +326,6 @@ Public Class view_reservas
                 Dim txt_boleto As TextBox = CType(e.Row.FindControl("txt_boletoID"), TextBox)
                 Dim txt_factura As TextBox = CType(e.Row.FindControl("txt_facturaID"), TextBox)
 
-                Dim intRslt As Integer = 0
                 Dim bitEmision As Boolean = False
 
                 Dim sSQL As String = Nothing
@@ -428,8 +423,6 @@ Public Class view_reservas
             intCedula = CInt(grvPaxCupoID.Rows(index).Cells(3).Text)
             strEstatus = grvPaxCupoID.Rows(index).Cells(11).Text
 
-            Dim intRslt As Integer = 0
-
             Dim Drp As DropDownList = CType(grvPaxCupoID.Rows(index).Cells(6).FindControl("lstStatusCupoID"), DropDownList)
             Dim sSQL As String = Nothing
 
@@ -441,7 +434,7 @@ Public Class view_reservas
             sSQL = "UPDATE dbo.FV_BlqCupos_RegPaxCupos SET id_status = @status" & " WHERE id_pax = " & intIdPax & " UPDATE dbo.FV_BlqCupos_RegPaxCupos_BK SET id_status = @status" & " WHERE id_pax = " & intIdPax
 
             Dim da As New SqlDataAdapter(sSQL, _str_Conexion)
-            da.SelectCommand.Parameters.AddWithValue("@status", Drp.SelectedValue.ToString)
+            da.SelectCommand.Parameters.AddWithValue("@status", Drp.SelectedValue)
             Dim dt As New DataTable()
 
             Try
@@ -709,7 +702,6 @@ Public Class view_reservas
             Dim dtCurrentTable As DataTable = DirectCast(ViewState("CurrentTable"), DataTable)
             Dim drCurrentRow As DataRow = Nothing
             Dim intTotRows As Integer = 0
-            Dim intCuposDisp As Integer = 0
 
             If dtCurrentTable.Rows.Count > 0 Then
                 intTotRows = CInt(sp_cupoAsgndoID.InnerText) - CInt(sp_cupoRsrvdoID.InnerText)
@@ -760,7 +752,7 @@ Public Class view_reservas
                         Return
                     End If
 
-                    If objRequest.RegistroValidacion(Nothing, sp_localizadorID.InnerText, CInt(txtDni.Text), CDate(sp_fecrsrvaID.InnerText.ToString), 3) = -1 Then
+                    If objRequest.RegistroValidacion(Nothing, sp_localizadorID.InnerText, CInt(txtDni.Text), CDate(sp_fecrsrvaID.InnerText), 3) = -1 Then
                         dv_regOkID.Visible = False
                         dv_errorID.Visible = True
                         lbl_errorID.Text = "La cédula ya se encuentra registrada en otra reserva para la misma fecha. Fila: " & i
@@ -925,7 +917,7 @@ Public Class view_reservas
             da.SelectCommand.Parameters.AddWithValue("@fecNac", IIf(txt_FechaNac.Text = "", DBNull.Value, dt_fecha))
             da.SelectCommand.Parameters.AddWithValue("@boleto", txt_Boleto.Text)
             da.SelectCommand.Parameters.AddWithValue("@factura", txt_Factura.Text)
-            da.SelectCommand.Parameters.AddWithValue("@idPax", txt_Id_pax.Text.ToString)
+            da.SelectCommand.Parameters.AddWithValue("@idPax", txt_Id_pax.Text)
             da.SelectCommand.Parameters.AddWithValue("@localizador", sp_localizadorID.InnerText)
             Dim dt As New DataTable()
 
